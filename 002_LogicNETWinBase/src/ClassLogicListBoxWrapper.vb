@@ -129,6 +129,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
     Public Function GetPropertyValue(ByVal obj As Object, ByVal PropName As String) As Object
         'Create Instance of PropertyInfo class. This class will provide the property with name in PropName from the Type Class
+        If TypeOf obj Is DataRow OrElse TypeOf obj Is DataRowView Then Return obj(PropName)
         Dim typ As Type = obj.GetType()
         Dim prpinfoObj As System.Reflection.PropertyInfo
         prpinfoObj = typ.GetProperty(PropName)
@@ -205,10 +206,10 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                     ' Binding items are matched on Data first and then on Text. The first index
                     ' matching either one wins.
-                    If itmThis.Data = value Then
+                    If itmThis.Data & "" = value & "" Then
                         SelectedIndex = index
                         Exit Property
-                    ElseIf itmThis.Text = value Then
+                    ElseIf itmThis.Text = value & "" Then
                         SelectedIndex = index
                         Exit Property
                     End If
@@ -218,7 +219,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
                         Dim tracum As Object
                         tracum = GetPropertyValue(Items(index), ValueMember)
 
-                        If tracum Is value Then
+                        If tracum = value Then
                             SelectedIndex = index
                             Exit Property
                         End If

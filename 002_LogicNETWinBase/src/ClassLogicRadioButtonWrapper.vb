@@ -146,7 +146,7 @@ Public Class ClassLogicRadioButtonGroup
                 ' Only a button becoming checked clears the others. Unchecking one can leave the
                 ' group with no button checked.
                 If NewCurrentItem.Checked Then
-                    For Each Item In Me
+                    For Each Item As ClassLogicRadioButtonWrapper In Me
                         If CType(Item, ClassLogicRadioButtonWrapper) Is NewCurrentItem Then Continue For
                         Item.Checked = False
                     Next

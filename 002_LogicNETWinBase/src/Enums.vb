@@ -370,3 +370,71 @@ Public Enum BaseApplicationType
     LeSalesOffline
     MobileApp
 End Enum
+
+''' <summary>
+''' Names and numbers of the Visual Basic MsgBoxStyle.
+''' </summary>
+<Flags()>
+Public Enum LogicMsgBoxStyle
+    ApplicationModal = 0
+    DefaultButton1 = 0
+    OkOnly = 0
+    OkCancel = 1
+    AbortRetryIgnore = 2
+    YesNoCancel = 3
+    YesNo = 4
+    RetryCancel = 5
+    Critical = 16
+    Question = 32
+    Exclamation = 48
+    Information = 64
+    DefaultButton2 = 256
+    DefaultButton3 = 512
+    SystemModal = 4096
+    MsgBoxHelp = 16384
+    MsgBoxSetForeground = 65536
+    MsgBoxRight = 524288
+    MsgBoxRtlReading = 1048576
+End Enum
+
+''' <summary>
+''' Names and numbers of the Visual Basic MsgBoxResult.
+''' </summary>
+Public Enum LogicMsgBoxResult
+    Ok = 1
+    Cancel = 2
+    Abort = 3
+    Retry = 4
+    Ignore = 5
+    Yes = 6
+    No = 7
+End Enum
+
+''' <summary>
+''' Names and numbers of the Windows Forms DialogResult.
+''' </summary>
+Public Enum LogicDialogResult
+    None = 0
+    OK = 1
+    Cancel = 2
+    Abort = 3
+    Retry = 4
+    Ignore = 5
+    Yes = 6
+    No = 7
+End Enum
+
+Public Enum LogicCursors
+    [Default]
+End Enum
+
+''' <summary>
+''' Numbers of the Windows Forms Keys modifiers.
+''' </summary>
+<Flags()>
+Public Enum WinKeys
+    None = 0
+    Shift = 65536
+    Control = 131072
+    Alt = 262144
+End Enum

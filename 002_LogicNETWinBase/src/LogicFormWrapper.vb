@@ -571,7 +571,7 @@ Public MustInherit Class LogicFormWrapper
             If Parent.TabbedForms.Contains(Parent) = False Then
                 ' The parent always takes index 0 of the list, ahead of its child tabs.
                 Parent.TabbedForms.Insert(0, Parent)
-                IsTabbedMDI = True
+                Parent.IsTabbedMDI = True
             End If
             If Parent.TabbedForms.Contains(Me) = False Then
                 Parent.TabbedForms.Add(Me)
@@ -579,7 +579,7 @@ Public MustInherit Class LogicFormWrapper
             End If
             ' For example, the first child shown in a new parent gives the list [parent,
             ' child], so the index is 1.
-            _SelectedTabIndex = Parent.TabbedForms.IndexOf(Me)
+            SelectedTabIndex = Parent.TabbedForms.IndexOf(Me)
         End If
         Show()
 

@@ -1,0 +1,3 @@
+Public Class ClassLogicTextBoxWrapper
+    Inherits LogicClassControlBase
+End Class
