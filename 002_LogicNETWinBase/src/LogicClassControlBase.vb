@@ -15,9 +15,6 @@ Public Class LogicClassControlBase
     <ScriptIgnore()>
     Public Property Parent As LogicFormWrapper
 
-    ''' <summary>
-    ''' Additions and clears raise ControlCollectionChanged.
-    ''' </summary>
     Private WithEvents _Controls As New GenericListWrapper(Of LogicClassControlBase)
     <ScriptIgnore()>
     Public ReadOnly Property Controls As GenericListWrapper(Of LogicClassControlBase)
@@ -26,8 +23,8 @@ Public Class LogicClassControlBase
         End Get
     End Property
 
-    Private Sub _Controls_ItemsChanged(sender As Object, e As EventArgs) Handles _Controls.ItemsChanged
-        RaiseEvent ControlCollectionChanged(Me, e)
+    Private Sub _Controls_Changed() Handles _Controls.ItemsChanged, _Controls.ItemRemoved, _Controls.IndexRemoved
+        RaiseEvent ControlCollectionChanged(Me, New EventArgs)
     End Sub
 
     ''' <summary>
