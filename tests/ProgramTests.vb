@@ -31,8 +31,9 @@ Public Class ProgramTests
 
     Private Sub SaveSettings(mid As String)
         Using key As RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(SettingsKey)
-            For Each pair In {"TxtMid", mid, "TxtPortName", "/dev/ttyS0", "TxtBaudRate", "9600", "TxtDatabits", "8", "TxtStopBits", "1", "TxtPath", Folder}.Select(Function(v, i) New With {v, i}).GroupBy(Function(x) x.i \ 2)
-                key.SetValue(pair(0).v, pair(1).v)
+            Dim values = {"TxtMid", mid, "TxtPortName", "/dev/ttyS0", "TxtBaudRate", "9600", "TxtDatabits", "8", "TxtStopBits", "1", "TxtPath", Folder}
+            For i = 0 To values.Length - 1 Step 2
+                key.SetValue(values(i), values(i + 1))
             Next
         End Using
     End Sub
@@ -75,18 +76,29 @@ Public Class ProgramTests
     ''' </summary>
     Private Function Answer(title As String, result As DialogResult) As Func(Of String)
         Dim said As String = Nothing
+        WhenShown(Function(f) f.Text = title AndAlso f IsNot Display,
+                  Sub(box)
+                      said = box.Text
+                      box.DialogResult = result
+                  End Sub)
+        Return Function() said
+    End Function
+
+    ''' <summary>
+    ''' Acts on the first open form that matches once it shows. A modal form's own message loop
+    ''' keeps the timer that looks for it running.
+    ''' </summary>
+    Private Sub WhenShown(match As Func(Of Form, Boolean), act As Action(Of Form))
         Dim driver As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler driver.Tick,
             Sub()
-                Dim box = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = title AndAlso f IsNot Display)
-                If box Is Nothing Then Exit Sub
+                Dim found = Application.OpenForms.Cast(Of Form).FirstOrDefault(match)
+                If found Is Nothing Then Exit Sub
                 driver.Stop()
-                said = box.Text
-                box.DialogResult = result
+                act(found)
             End Sub
         driver.Start()
-        Return Function() said
-    End Function
+    End Sub
 
     Private Const Port As String = " mid=MID1 port=/dev/ttyS0 baud=9600 parity=0 databits=8 stopbits=1"
 
@@ -127,19 +139,15 @@ Public Class ProgramTests
         StartWith("MID1")
         Screens()
         Dim loaded As String = Nothing
-        Dim driver As New Windows.Forms.Timer With {.Interval = 100}
-        AddHandler driver.Tick,
-            Sub()
-                Dim dialog = Application.OpenForms.OfType(Of FrmSettings).FirstOrDefault
-                If dialog Is Nothing Then Exit Sub
-                driver.Stop()
-                loaded = dialog.Controls("TxtMid").Text & " " & dialog.Controls("TxtPath").Text
-                For Each pair In {"TxtMid", "MID2", "TxtPosId", "POS2", "TxtPortName", "/dev/ttyUSB0", "TxtBaudRate", "115200", "TxtParity", "2", "TxtDatabits", "7", "TxtStopBits", "2"}.Select(Function(v, i) New With {v, i}).GroupBy(Function(x) x.i \ 2)
-                    dialog.Controls(pair(0).v).Text = pair(1).v
-                Next
-                CType(dialog.AcceptButton, Button).PerformClick()
-            End Sub
-        driver.Start()
+        WhenShown(Function(f) TypeOf f Is FrmSettings,
+                  Sub(dialog)
+                      loaded = dialog.Controls("TxtMid").Text & " " & dialog.Controls("TxtPath").Text
+                      Dim values = {"TxtMid", "MID2", "TxtPosId", "POS2", "TxtPortName", "/dev/ttyUSB0", "TxtBaudRate", "115200", "TxtParity", "2", "TxtDatabits", "7", "TxtStopBits", "2"}
+                      For i = 0 To values.Length - 1 Step 2
+                          dialog.Controls(values(i)).Text = values(i + 1)
+                      Next
+                      CType(dialog.AcceptButton, Button).PerformClick()
+                  End Sub)
         ClickTray("SettingsToolStripMenuItem")
         Assert.Equal("MID1 " & Folder, loaded)
         Dim device = " mid=MID2 port=/dev/ttyUSB0 baud=115200 parity=2 databits=7 stopbits=2"
