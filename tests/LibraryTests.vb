@@ -102,6 +102,8 @@ Public Class LibraryTests
             Assert.Equal({"Saved", "Note", "TxtName"}, {ex.Message, ex.Title, ex.ControlToFocus})
             Assert.Equal(LogicMsgBoxResult.No, WinHelpers.ShowMessage("Sure?", LogicMsgBoxStyle.YesNo Or LogicMsgBoxStyle.Question, "Ask"))
             Assert.Equal({"Delete?|Q", "Sure?|Ask"}, asked)
+            AddHandler f.ExceptionEvent, Sub(s As Object, e As Exception, ByRef h As Boolean) h = True
+            f.DisplayError(New InvalidOperationException("handled by the host"))
         Finally
             WinHelpers.ApplicationMode = AppMode.Windows
             RemoveHandler WinHelpers.MessageBoxEventHandler, box
@@ -209,6 +211,8 @@ Public Class LibraryTests
         Assert.Equal({0, 1}, lb.SelectedIndexes)
         Assert.Equal({"a", "c"}, lb.CheckedItems.Select(Function(i) i.ToString))
         Assert.Equal({"a", "c", "d", Nothing}, lb.List)
+        lb.List = {"x", "y", "z"}
+        Assert.Equal(0, lb.SelCount)
     End Sub
 
     <Fact>
@@ -256,6 +260,29 @@ Public Class LibraryTests
         Assert.Equal({"a:2", "b:1", "c:3", "d:4"}, nav.OrderedList.Select(Function(o) o.Data & ":" & o.Order))
         nav.OrderedList = New List(Of OrderedListDet) From {New OrderedListDet With {.Index = 0, .Order = 9}}
         Assert.Equal("acdb", names())
+        ' Order values that once tied: seed 100 after a move up and down, and a view that differs from row order.
+        dt = New DataTable
+        dt.Columns.Add("Name")
+        dt.Columns.Add("Ord", GetType(Integer))
+        For Each n In "pqrst"
+            dt.Rows.Add(n, 0)
+        Next
+        dt.DefaultView.Sort = "Ord"
+        nav = New ClassLogicNavigatorWrapper With {.DataSource = dt, .SeedValue = 100, .Position = 3}
+        nav.MoveUp()
+        nav.Position = 0
+        nav.MoveDown()
+        nav.Position = 3
+        nav.MoveFirst()
+        Assert.Equal("rqpst", names())
+        dt = dt.Clone
+        For Each o In {1, 2, 3, 5, 4}
+            dt.Rows.Add("pqrst"(dt.Rows.Count), o)
+        Next
+        dt.DefaultView.Sort = "Ord"
+        nav = New ClassLogicNavigatorWrapper With {.DataSource = dt, .Position = 1}
+        nav.MoveLast()
+        Assert.Equal("prtsq", names())
 
         Dim items As New List(Of String) From {"a", "b", "c"}
         Dim swaps As New List(Of String)
@@ -379,8 +406,9 @@ Public Class LibraryTests
         list.Insert(0, 5)
         list.RemoveAt(1)
         Assert.Equal({5}, list)
+        list.AddRange({7, 8})
         list.Clear()
-        Assert.Equal({"added 1", "inserted 5 at 0", "removed at 1", "cleared"}, heard)
+        Assert.Equal({"added 1", "inserted 5 at 0", "removed at 1", "added 7", "added 8", "cleared"}, heard)
     End Sub
 
     <Fact>
@@ -448,6 +476,7 @@ Public Class LibraryTests
             Dim later = d.AddHours(30)
             Assert.True(later > d AndAlso d = DateTimeExtended.FromRoundTripString(d.ToRoundTripString))
             Assert.Equal(TimeSpan.FromHours(30), later - d)
+            Assert.True(later - TimeSpan.FromHours(30) = d)
             Dim utc = later.SwitchOffset(TimeSpan.Zero)
             Assert.Equal({"01/03/2024", "0"}, {utc.ToddMMyyyy, utc.Hour.ToString})
             Assert.True(utc = later)
@@ -491,6 +520,7 @@ Public Class LibraryTests
         Assert.Equal({1, 2}, grid.Styles.Select(Function(s) s.Row))
         grid.Rows.RemoveItem(1)
         Assert.Equal({"1:2"}, grid.Styles.Select(Function(s) s.Row & ":" & s.Value))
+        grid.Rows(1).UserData = "z"
         grid.Rows.Insert(0)
         Assert.Equal(3, grid.Rows.Count)
         grid.Rows(1).Height = 20
@@ -499,6 +529,6 @@ Public Class LibraryTests
         grid.Cols(1).Width = 50
         grid.Cols(0).Visible = False
         grid.Cols(1).UserData = "y"
-        Assert.Equal({"removed 1", "height 0", "row data 2", "width 1", "visible 0", "col data 1"}, heard)
+        Assert.Equal({"removed 1", "row data 1", "height 1", "row data 2", "width 1", "visible 0", "col data 1"}, heard)
     End Sub
 End Class

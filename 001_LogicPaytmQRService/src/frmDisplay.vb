@@ -239,6 +239,7 @@ Public Class FrmDisplay
         If MsgBox("Are you sure to exit application", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Exit") = MsgBoxResult.No Then
             Exit Sub
         End If
+        NotifyIcon1.Visible = False
         Application.Exit()
     End Sub
 End Class

@@ -283,9 +283,9 @@ Public Class ClassLogicNavigatorWrapper
                             Dim row, row1 As DataRowView
                             row1 = _DataSource.DefaultView(Count - 1)
                             row = _DataSource.DefaultView(i)
-                            row(OrderField) = Count - 1 + SeedValue + 1
+                            row(OrderField) = Count + SeedValue + 1
                             AcceptChanges()
-                            row1(OrderField) = Count - 1 + SeedValue
+                            row1(OrderField) = Count - 1 + SeedValue + 1
                             Dim _rows As New List(Of DataRowView)
                             Dim origin As Integer = i
                             Threading.Interlocked.Decrement(i)
@@ -349,9 +349,9 @@ Public Class ClassLogicNavigatorWrapper
                         Dim row, row1 As DataRowView
                         row1 = _DataSource.DefaultView(0)
                         row = _DataSource.DefaultView(i)
-                        row(OrderField) = 0 + SeedValue + 1
+                        row(OrderField) = SeedValue
                         AcceptChanges()
-                        row1(OrderField) = 1 + SeedValue + 1
+                        row1(OrderField) = 0 + SeedValue + 1
                         Dim _rows As New List(Of DataRowView)
                         Threading.Interlocked.Increment(i)
                         Dim origin As Integer = i

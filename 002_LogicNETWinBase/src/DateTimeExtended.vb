@@ -373,8 +373,7 @@ Public Structure DateTimeExtended
     End Operator
 
     Public Shared Operator -(ByVal d As DateTimeExtended, ByVal t As TimeSpan) As DateTimeExtended
-        Dim dt = d.DateTime() - t
-        Return (New DateTimeExtended(dt))
+        Return New DateTimeExtended(d.DatetimeOffSet - t)
     End Operator
 
     Public Shared Operator -(ByVal left As DateTimeExtended, ByVal right As DateTimeExtended) As TimeSpan

@@ -104,7 +104,7 @@ Imports System.Collections.ObjectModel
 
 	Public Shadows Sub AddRange(ByVal collection As IEnumerable(Of T))
 		MyBase.AddRange(collection)
-		For Each item As T In Me
+		For Each item As T In collection
 			RaiseEvent ItemAdded(Me, item)
 		Next
 		RaiseEvent ItemsChanged(Me, New EventArgs)

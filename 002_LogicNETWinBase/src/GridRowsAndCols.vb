@@ -153,6 +153,7 @@ Public Class GridRows
     Public Sub RemoveItem(ByVal index As Integer)
 
         Rows.RemoveAt(index)
+        For k = index To Rows.Count - 1 : Rows(k).Index = k : Next
         Grid.ItemHasBeenRemoved(index)
     End Sub
     Public Property MaxSize() As Integer
@@ -172,6 +173,7 @@ Public Class GridRows
         Dim r As New GridRowDef(Me)
 
         Rows.Insert(index, r)
+        For k = index To Rows.Count - 1 : Rows(k).Index = k : Next
         RaiseEvent RowCountChanged()
     End Sub
 End Class

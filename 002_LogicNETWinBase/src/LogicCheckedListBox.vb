@@ -93,6 +93,10 @@ Public Class LogicCheckedListBoxItemCollection
         Next
         CheckedItemIndexes = NewCheckedItemIndexes
     End Sub
+
+    Private Sub LogicCheckedListBoxItemCollection_ItemsCleared(sender As Object, e As EventArgs) Handles MyBase.ItemsCleared
+        CheckedItemIndexes.Clear()
+    End Sub
 End Class
 
 Public Class ClassForListBoxBinding

@@ -42,7 +42,7 @@ Public MustInherit Class LogicFormWrapper
     Public Event ControlDeactivated(Sender As Object, c As LogicClassControlBase)
     Public Event ControlActivated(Sender As Object, c As LogicClassControlBase)
     Public Event AfterFormShown(sender As Object, e As EventArgs)
-    Public Event ExceptionEvent(ByVal sender As Object, ByVal ex As Exception, ByVal Handled As Boolean)
+    Public Event ExceptionEvent(ByVal sender As Object, ByVal ex As Exception, ByRef Handled As Boolean)
 
     Public Property Modal As Boolean = False
     Public Property InvokePaint As Boolean = True
