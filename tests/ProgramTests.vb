@@ -16,8 +16,17 @@ Public Class ProgramTests
     Private ReadOnly Device As New StringWriter
     Private ReadOnly SavedOut As TextWriter = Console.Out
     Private Display As FrmDisplay
+    Private ReadOnly Kept As New Dictionary(Of String, Object)
 
     Public Sub New()
+        Using key As RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(SettingsKey)
+            If key IsNot Nothing Then
+                For Each name In key.GetValueNames
+                    Kept(name) = key.GetValue(name)
+                Next
+            End If
+        End Using
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(SettingsKey, False)
         Directory.CreateDirectory(Folder)
         Console.SetOut(Device)
     End Sub
@@ -26,6 +35,13 @@ Public Class ProgramTests
         Console.SetOut(SavedOut)
         If Display IsNot Nothing Then Display.Dispose()
         Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree(SettingsKey, False)
+        If Kept.Count > 0 Then
+            Using key As RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(SettingsKey)
+                For Each value In Kept
+                    key.SetValue(value.Key, value.Value)
+                Next
+            End Using
+        End If
         Directory.Delete(Folder, True)
     End Sub
 
