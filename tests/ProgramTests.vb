@@ -45,17 +45,17 @@ Public Class ProgramTests
         Directory.Delete(Folder, True)
     End Sub
 
-    Private Sub SaveSettings(mid As String)
+    Private Sub SaveSettings(mid As String, Optional requests As String = Nothing)
         Using key As RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(SettingsKey)
-            Dim values = {"TxtMid", mid, "TxtPortName", "/dev/ttyS0", "TxtBaudRate", "9600", "TxtDatabits", "8", "TxtStopBits", "1", "TxtPath", Folder}
+            Dim values = {"TxtMid", mid, "TxtPortName", "/dev/ttyS0", "TxtBaudRate", "9600", "TxtDatabits", "8", "TxtStopBits", "1", "TxtPath", If(requests, Folder)}
             For i = 0 To values.Length - 1 Step 2
                 key.SetValue(values(i), values(i + 1))
             Next
         End Using
     End Sub
 
-    Private Sub StartWith(mid As String)
-        SaveSettings(mid)
+    Private Sub StartWith(mid As String, Optional requests As String = Nothing)
+        SaveSettings(mid, requests)
         Display = New FrmDisplay
         Display.Show()
         Application.DoEvents()
@@ -189,6 +189,23 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub StartWithAMissingFolderWatchesTheFolderTheSettingsThenName()
+        Dim said = Answer("Settings", DialogResult.OK)
+        StartWith("MID1", Path.Combine(Folder, "missing"))
+        Assert.Equal("Settings", said())
+        ClickTray("HomeScreenToolStripMenuItem")
+        Assert.Empty(Screens())
+        WhenShown(Function(f) TypeOf f Is FrmSettings,
+                  Sub(dialog)
+                      dialog.Controls("TxtPath").Text = Folder
+                      CType(dialog.AcceptButton, Button).PerformClick()
+                  End Sub)
+        ClickTray("SettingsToolStripMenuItem")
+        Screens()
+        Assert.Equal({"showHomeScreen" & Port}, Request("{""MethodName"":""DisplayHomeScreen"",""Mid"":""MID1""}"))
+    End Sub
+
+    <Fact>
     Public Sub TrayExitAsksAndQuitsOnlyOnYes()
         StartWith("MID1")
         Dim said = Answer("Exit", DialogResult.No)
@@ -198,6 +215,8 @@ Public Class ProgramTests
         Answer("Exit", DialogResult.Yes)
         ClickTray("ExitToolStripMenuItem")
         Assert.DoesNotContain(Display, Application.OpenForms.Cast(Of Form))
+        ' Takes the quit message that Exit posts, so later tests' message boxes stay open.
+        Application.DoEvents()
     End Sub
 
     <Fact>

@@ -23,14 +23,14 @@ Public Class FrmDisplay
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         GetSettings()
-        ' Both a merchant id and a folder are required. Without them the device is never
-        ' contacted and no folder is watched.
+        ' Both a merchant id and an existing folder are required. Without them the device is
+        ' never contacted and no folder is watched.
         If String.IsNullOrEmpty(mid) Then
             MsgBox("Invalid settings", MsgBoxStyle.Critical, "Settings")
             Exit Sub
         End If
 
-        If String.IsNullOrEmpty(path) Then
+        If String.IsNullOrEmpty(path) OrElse Not Directory.Exists(path) Then
             MsgBox("Invalid settings", MsgBoxStyle.Critical, "Settings")
             Exit Sub
         End If
@@ -50,12 +50,12 @@ Public Class FrmDisplay
         mid = GetRegistry("TxtMid")
         posid = GetRegistry("TxtPosId")
         portName = GetRegistry("TxtPortName")
-        ' A missing or non-numeric value gives 0 and replaces the field's initial default, so
-        ' 115200 becomes 0 when the baud rate is absent.
-        baudRate = Val(GetRegistry("TxtBaudRate") & "")
-        parity = Val(GetRegistry("TxtParity") & "")
-        databits = Val(GetRegistry("TxtDatabits") & "")
-        stopBits = Val(GetRegistry("TxtStopBits") & "")
+        ' An absent or empty value keeps the field as it is, so 115200 stays when the baud rate
+        ' is absent. A non-numeric value gives 0.
+        If GetRegistry("TxtBaudRate") <> "" Then baudRate = Val(GetRegistry("TxtBaudRate") & "")
+        If GetRegistry("TxtParity") <> "" Then parity = Val(GetRegistry("TxtParity") & "")
+        If GetRegistry("TxtDatabits") <> "" Then databits = Val(GetRegistry("TxtDatabits") & "")
+        If GetRegistry("TxtStopBits") <> "" Then stopBits = Val(GetRegistry("TxtStopBits") & "")
         path = GetRegistry("TxtPath") & ""
     End Sub
 
@@ -92,8 +92,8 @@ Public Class FrmDisplay
             End If
             Dim counter As Integer = 0
             ' Runs on the UI thread because the watcher's SynchronizingObject is this form, so
-            ' each sleep freezes the tray menu. A file still locked after 10 checks (about 5
-            ' seconds of sleeps) is abandoned without being read or deleted.
+            ' each sleep freezes the tray menu. A file still locked, or that can't be opened, after
+            ' 10 checks (about 5 seconds of sleeps) is abandoned without being read or deleted.
             While True
                 Try
                     If IsFileLocked(FullPath) Then
@@ -109,7 +109,10 @@ Public Class FrmDisplay
                         Exit While
                     End If
                 Catch ex As Exception
-
+                    counter = counter + 1
+                    If counter = 10 Then
+                        Exit Sub
+                    End If
                 End Try
             End While
             If File.Exists(s) Then
@@ -211,6 +214,8 @@ Public Class FrmDisplay
     End Sub
 
     Private Sub HomeScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HomeScreenToolStripMenuItem.Click
+        ' After a start with invalid settings there is no device object until the settings are saved.
+        If obj Is Nothing Then Exit Sub
         obj.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
 
     End Sub
@@ -219,9 +224,13 @@ Public Class FrmDisplay
 
         Dim frm As New FrmSettings()
         frm.ShowDialog()
-        ' Settings are re-read after the dialog closes, and the home screen is downloaded
-        ' again with them.
+        ' Settings are re-read after the dialog closes, the watcher moves to the folder they
+        ' name, and the home screen is downloaded again with them.
         GetSettings()
+        If Directory.Exists(path) Then
+            FileSystemWatcher1.Path = path
+            FileSystemWatcher1.Filter = "*.paytm"
+        End If
         obj = New Paytm.QrDisplay
         obj.downloadHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
         obj.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
@@ -231,7 +240,10 @@ Public Class FrmDisplay
         Dim Value As String = ""
         Dim rkApp As Microsoft.Win32.RegistryKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\CysaVia\" & AppCap, True)
         ' GetValue returns Nothing for an absent value, which is why callers append "".
-        If rkApp IsNot Nothing Then Value = rkApp.GetValue(Key)
+        If rkApp IsNot Nothing Then
+            Value = rkApp.GetValue(Key)
+            rkApp.Close()
+        End If
         Return Value
     End Function
 
