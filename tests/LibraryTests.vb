@@ -176,6 +176,12 @@ Public Class LibraryTests
         Assert.Equal(2, lb.SelectedValue)
         lb.DataSource = New List(Of String) From {"x", "y"}
         Assert.Equal({"x", "y"}, lb.ItemList)
+        lb.DataSource = New List(Of Integer) From {3, 4}
+        lb.ValueMember = ""
+        lb.SelectedValue = 4
+        Assert.Equal(1, lb.ListIndex)
+        lb.AddItemsFromDataView(New DataView(dt, "Id > 1", "", DataViewRowState.CurrentRows), 0, 1)
+        Assert.Equal({"Two"}, lb.ItemList)
 
         Dim codes As New ClassLogicListBoxWrapper
         codes.AddItem("Cash", 10)
@@ -188,11 +194,11 @@ Public Class LibraryTests
         Assert.Equal({2, 30}, {codes.ListIndex, codes(2)})
         codes.SetListIndexOnBasisOfItemData(20)
         Assert.Equal(1, codes.ListIndex)
-        codes.RemoveItem(2)
-        codes.ListIndex = 1
-        codes.RemoveItem(1)
+        codes.RemoveItem(0)
+        Assert.Equal("Card", codes.Text)
+        codes.RemoveItem(0)
         Assert.Equal(-1, codes.ListIndex)
-        Assert.Equal({"Cash"}, codes.ItemList)
+        Assert.Equal({"Wallet"}, codes.ItemList)
     End Sub
 
     <Fact>
@@ -201,6 +207,7 @@ Public Class LibraryTests
         lb.List = {"a", "b", "c", "d"}
         lb.ListItemData = {"1", "2", "", "4"}
         Assert.Equal({1, 2, 0, 4}, Enumerable.Range(0, 4).Select(Function(i) CInt(lb.ItemData(i))))
+        Assert.Equal(4, lb.GetItemData(3))
         lb(0) = 1
         lb.SetItemChecked(2, True)
         lb.SetSelected(3, True)
@@ -213,6 +220,10 @@ Public Class LibraryTests
         Assert.Equal({"a", "c", "d", Nothing}, lb.List)
         lb.List = {"x", "y", "z"}
         Assert.Equal(0, lb.SelCount)
+        Dim early As New ClassLogicCheckedListBoxWrapper
+        early.ListItemData = {"5"}
+        early.List = {"p", "q"}
+        Assert.Equal({5, 0}, {CInt(early.ItemData(0)), CInt(early.ItemData(1))})
     End Sub
 
     <Fact>
@@ -232,9 +243,20 @@ Public Class LibraryTests
         dt.Columns.Add("Id", GetType(Integer))
         dt.Columns.Add("Name")
         dt.Rows.Add(5, "Five")
-        nav.AddItemsFromDataView(dt.DefaultView, 0, 1)
-        Assert.Equal({"Five", Nothing}, nav.List)
-        Assert.Equal(5, nav.ItemData(0))
+        dt.Rows.Add(6, "Six")
+        nav.AddItemsFromDataView(New DataView(dt, "", "Id DESC", DataViewRowState.CurrentRows), 0, 1)
+        Assert.Equal({"Six", "Five", Nothing}, nav.List)
+        Assert.Equal(6, nav.ItemData(0))
+
+        Dim hosted As New ClassLogicNavigationListBoxWrapper(New TestForm)
+        Dim moved As New List(Of Integer)
+        AddHandler hosted.ItemPositionChanged, Sub(i) moved.Add(i)
+        hosted.ListItemData = {"7"}
+        hosted.List = {"a", "b"}
+        Assert.Equal(7, hosted.ItemData(0))
+        hosted.Navigator.Position = 0
+        hosted.Navigator.MoveDown()
+        Assert.Equal({1, 0}, moved)
     End Sub
 
     <Fact>
@@ -258,8 +280,14 @@ Public Class LibraryTests
         nav.MoveFirst()
         Assert.Equal({"bacd", "0"}, {names(), nav.Position.ToString})
         Assert.Equal({"a:2", "b:1", "c:3", "d:4"}, nav.OrderedList.Select(Function(o) o.Data & ":" & o.Order))
-        nav.OrderedList = New List(Of OrderedListDet) From {New OrderedListDet With {.Index = 0, .Order = 9}}
-        Assert.Equal("acdb", names())
+        Assert.Equal(4, dt.GetChanges(DataRowState.Added).Rows.Count)
+        Dim reversed = nav.OrderedList
+        reversed.ForEach(Sub(o) o.Order = 5 - o.Order)
+        nav.OrderedList = reversed
+        Assert.Equal("dcab", names())
+        Dim unsorted = dt.Clone
+        unsorted.Rows.Add("x", 7)
+        Assert.Equal({0}, New ClassLogicNavigatorWrapper With {.DataSource = unsorted}.OrderedList.Select(Function(o) o.Order))
         ' Order values that once tied: seed 100 after a move up and down, and a view that differs from row order.
         dt = New DataTable
         dt.Columns.Add("Name")
@@ -288,6 +316,8 @@ Public Class LibraryTests
         Dim swaps As New List(Of String)
         Dim lst As New ClassLogicNavigatorWrapper With {.DataSource = items}
         AddHandler lst.IndexesSwapped, Sub(i1, i2) swaps.Add(i1 & "" & i2)
+        lst.MoveDown()
+        lst.MoveLast()
         lst.Position = 0
         lst.MoveDown()
         lst.MoveLast()
@@ -356,6 +386,8 @@ Public Class LibraryTests
             Assert.Equal("01/02/2023", d.Text)
             d.Text = "28/02/2023"
             Assert.Equal(2, changes)
+            d.Text = ""
+            Assert.Equal({"", ""}, {d.Text, d.PropGetMonthEndDate})
         Finally
             Thread.CurrentThread.CurrentCulture = saved
         End Try
@@ -408,6 +440,10 @@ Public Class LibraryTests
         Assert.Equal({5}, list)
         list.AddRange({7, 8})
         list.Clear()
+        AddHandler list.BeforeAddItem, Sub(s, item, e) If item = 99 Then Throw New InvalidOperationException
+        Assert.Throws(Of InvalidOperationException)(Sub() list.Add(99))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() list.RemoveAt(5))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Sub() list.Insert(9, 1))
         Assert.Equal({"added 1", "inserted 5 at 0", "removed at 1", "added 7", "added 8", "cleared"}, heard)
     End Sub
 
@@ -481,6 +517,27 @@ Public Class LibraryTests
             Assert.Equal({"01/03/2024", "0"}, {utc.ToddMMyyyy, utc.Hour.ToString})
             Assert.True(utc = later)
             Assert.Throws(Of FormatException)(Sub() DateTimeExtended.FromddMMyyyy("2024-02-29"))
+            ' Values at an offset other than the application's and the machine's.
+            Dim two = New DateTimeExtended(2024, 1, 1, 10, 0, 0, TimeSpan.FromHours(2))
+            Assert.True(DateTimeExtended.Parse("2024-01-01T10:00:00+02:00") = two)
+            Assert.True(DateTimeExtended.FromRoundTripString(two.ToRoundTripString) = two)
+            Assert.True(DateTimeExtended.FromFileTime(two.ToFileTime) = two)
+            Dim parsed As DateTimeExtended
+            Assert.True(DateTimeExtended.TryParse("2024-01-01T08:00:00Z", parsed) AndAlso parsed = two)
+            Assert.Equal(-1, DateTimeExtended.Compare(two, New DateTimeExtended(2024, 1, 1, 9, 0, 0, TimeSpan.Zero)))
+            Assert.Single(New HashSet(Of DateTimeExtended) From {two, two.ToUniversalTime})
+            Dim sorted As New ArrayList From {later, d}
+            sorted.Sort()
+            Assert.True(CType(sorted(0), DateTimeExtended) = d)
+            Dim machineZone = Environment.GetEnvironmentVariable("TZ")
+            Environment.SetEnvironmentVariable("TZ", "Europe/London")
+            TimeZoneInfo.ClearCachedData()
+            Try
+                Assert.True(DateTimeExtended.FromLocalDateTime(New DateTime(2024, 7, 1, 10, 0, 0)) = New DateTimeExtended(2024, 7, 1, 9, 0, 0, TimeSpan.Zero))
+            Finally
+                Environment.SetEnvironmentVariable("TZ", machineZone)
+                TimeZoneInfo.ClearCachedData()
+            End Try
         Finally
             Globalization.ApplicationTimeZone = Nothing
         End Try

@@ -228,13 +228,14 @@ Public Class ClassLogicCheckedListBoxWrapper
     End Property
 
     Private Sub FillList()
-        ' The Items setter accepts Nothing, so there may be no collection to fill.
-        If _Items Is Nothing Then Exit Sub
+        ' The Items setter accepts Nothing, so there may be no collection to fill, and
+        ' ListItemData may be set before there is a List.
+        If _Items Is Nothing OrElse ListItems Is Nothing Then Exit Sub
         _Items.Clear()
         Dim intcount As Integer = 0
         ' m_ListItemData is indexed by the count of non-Nothing entries seen so far. For List
         ' {"a", Nothing, "b"} it reads data slots 0 and 1, so the two arrays line up only after
-        ' Nothing entries are dropped.
+        ' Nothing entries are dropped. Items past the end of the data get none.
         For Each s In ListItems
             If s Is Nothing Then
                 Continue For
@@ -242,7 +243,7 @@ Public Class ClassLogicCheckedListBoxWrapper
             If m_ListItemData Is Nothing Then
                 AddItem(s)
             Else
-                If m_ListItemData(intcount) Is Nothing Then
+                If intcount > UBound(m_ListItemData) OrElse m_ListItemData(intcount) Is Nothing Then
                     AddItem(s)
                 Else
                     ' An empty data string becomes 0. Any other string goes through VB's implicit
@@ -271,7 +272,7 @@ Public Class ClassLogicCheckedListBoxWrapper
         Dim result As Integer = 0
         Try
             ' Any exception here leaves the result at 0.
-            result = Val(_Items(Index))
+            result = Val(ItemData(Index))
         Catch
 
 
@@ -288,9 +289,8 @@ Public Class ClassLogicCheckedListBoxWrapper
         End If
 
 
-        ' This walks the underlying table, not the view, so the view's row filter and sort order
-        ' have no effect here.
-        For Each ele As DataRow In ParaDataView.Table.Rows
+        ' This walks the view, so its row filter and sort order decide the items and their order.
+        For Each ele As DataRowView In ParaDataView
 
             _Items.Add(New ClassForListBoxBinding(ele.Item(ParaDisplayField), _
                                                      ele.Item(ParaDataField)))

@@ -27,7 +27,8 @@ Public Class ClassLogicContainerWrapper
                     If LinkedUIControl.Controls.Contains(m_controlBase.LinkedUIControl) = False Then LinkedUIControl.Controls.Add(m_controlBase.LinkedUIControl)
                 Else
                     ' A child with no linked control yet is attached later, when it raises
-                    ' LinkedControlUpdated.
+                    ' LinkedControlUpdated. The handler is removed first so reruns don't add it twice.
+                    RemoveHandler m_controlBase.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
                     AddHandler m_controlBase.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
                 End If
             Next

@@ -160,8 +160,10 @@ Public Class ClassLogicDateControlWrapper
             If ParaReturnParsedValueOnly = True Then
                 Return ParaValue
             End If
-            ' Blank text or text that is not a date returns "" and leaves the cached dates as they
-            ' were. Only an exception clears them.
+            ' Blank text or text that is not a date returns "" and clears the cached dates, as an
+            ' exception does.
+            m_PropGetMonthEndDate = ""
+            m_PropGetMonthStartDate = ""
             If Trim(ParaValue) = "" Then Return ""
             If IsDate(ParaValue) = False Then Return ""
             m_StringArray = Split(ParaValue, "/")

@@ -224,7 +224,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
                             Exit Property
                         End If
                     Else
-                        If Items(index) Is value Then
+                        If Object.Equals(Items(index), value) Then
                             SelectedIndex = index
                             Exit Property
 
@@ -360,6 +360,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
     End Property
     Public Sub AddItemsFromDataView(ByVal ParaDataView As DataView, ByVal ParaDataField As Integer, ByVal ParaDisplayField As Integer, Optional ByVal ParaClear As Boolean = True)
 
+        Dim KeepItemsChangedMuted As Boolean = DoNotInvokeItemsChanged
         Try
 
 
@@ -372,18 +373,19 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
             End If
 
             DoNotInvokeItemsChanged = True
-            ' Table.Rows is read, so the view's sort and filter are ignored and every row of the
-            ' underlying table is added. Both field arguments are column ordinals.
-            For Each datRow As DataRow In ParaDataView.Table.Rows
+            ' The view is read, so its sort and filter decide which rows are added and in which
+            ' order. Both field arguments are column ordinals.
+            For Each datRow As DataRowView In ParaDataView
                 Items.Add(New ClassComboBoxWrapperBinding(datRow(ParaDisplayField), datRow(ParaDataField)))
             Next datRow
 
-            DoNotInvokeItemsChanged = False
+            DoNotInvokeItemsChanged = KeepItemsChangedMuted
 
             RaiseEvent DataSourceChanged(Me, New EventArgs)
         Catch ex As Exception
-            ' The flag is reset here so a failed fill does not leave ItemsChanged muted.
-            DoNotInvokeItemsChanged = False
+            ' The flag is restored here so a failed fill does not leave ItemsChanged muted unless
+            ' DoNotUpdateUI had muted it.
+            DoNotInvokeItemsChanged = KeepItemsChangedMuted
             Throw ex
 
         End Try
@@ -392,9 +394,14 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
     Public Sub RemoveItem(ByVal Index As Integer)
         Items.RemoveAt(Index)
-        ' Only a selection past the new end is reset to -1. A selection after the removed index is
-        ' not shifted. For example, with 5 items and index 3 selected, removing index 1 leaves
-        ' index 3 pointing at what was item 4.
+        ' Removing the selected item resets the selection to -1, and a selection after the removed
+        ' index moves down with its item. For example, with 5 items and index 3 selected, removing
+        ' index 1 leaves index 2 selected.
+        If Index = _SelectedIndex Then
+            _SelectedIndex = -1
+        ElseIf Index < _SelectedIndex Then
+            _SelectedIndex -= 1
+        End If
         If _SelectedIndex > Items.Count - 1 Then _SelectedIndex = -1
         RaiseEvent DataSourceChanged(Me, New EventArgs)
     End Sub
@@ -527,6 +534,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
     End Sub
 
     Private Sub _Navigator_Rebind() Handles _Navigator.Rebind
+        Dim KeepItemsChangedMuted As Boolean = DoNotInvokeItemsChanged
         Try
             If _DataSource IsNot Nothing Then
 
@@ -538,7 +546,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
                 If TypeOf _DataSource Is DataTable Then
                     ' In the DataTable branch, clear, change and add notifications all stay muted
                     ' for the whole rebuild. The Finally block restores every flag, including
-                    ' after an exception.
+                    ' after an exception, and keeps changes muted when DoNotUpdateUI is set.
                     DoNotInvokeItemsCleared = True
                     DoNotInvokeItemsChanged = True
                     Items.Clear()
@@ -596,7 +604,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
         Finally
             DoNotInvokeItemsCleared = False
-            DoNotInvokeItemsChanged = False
+            DoNotInvokeItemsChanged = KeepItemsChangedMuted
 
             DoNotInvokeItemsAdded = False
         End Try

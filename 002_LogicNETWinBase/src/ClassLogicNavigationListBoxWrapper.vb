@@ -60,13 +60,13 @@ Public Class ClassLogicNavigationListBoxWrapper
                 Me.Parent.Controls.Add(Me)
             End If
         End If
-        ' The child lists get the same parent. _Navigator is attached only by InitializeListBox,
-        ' so here it stays unset until Style is assigned.
+        ' The child lists get the same parent. _Navigator is attached by InitializeListBox.
         List1 = New ClassLogicListBoxWrapper(Me.Parent)
         ChkListBox1 = New ClassLogicCheckedListBoxWrapper(Me.Parent)
         VarListBox = List1
         List1.EnableNavigation = True
         ChkListBox1.EnableNavigation = True
+        InitializeListBox()
     End Sub
 
     Public Property ListIndex() As Integer
@@ -181,7 +181,8 @@ Public Class ClassLogicNavigationListBoxWrapper
         End Get
         Set(ByVal Value() As String)
             m_ListItemData = Value
-            FillList()
+            ' Data set before the list is kept for it, since filling without a list drops the data.
+            If ListItems IsNot Nothing Then FillList()
         End Set
     End Property
     Public Sub AddItem(ByVal Item As String, Optional ByVal ItemData As Integer = 0)
@@ -283,9 +284,9 @@ Public Class ClassLogicNavigationListBoxWrapper
         If ParaClear Then
             VarListBox.Items.Clear()
         End If
-        ' Rows come from the underlying table, so the view's RowFilter and Sort neither limit nor
-        ' order them. The field arguments are column ordinals.
-        For Each row As System.Data.DataRow In ParaDataView.Table.Rows
+        ' Rows come from the view, so its RowFilter and Sort limit and order them. The field
+        ' arguments are column ordinals.
+        For Each row As System.Data.DataRowView In ParaDataView
             VarListBox.Items.Add(New ClassForListBoxBinding(row(ParaDisplayField), row(ParaDataField)))
         Next
 

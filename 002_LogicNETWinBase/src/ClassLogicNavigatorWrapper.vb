@@ -144,9 +144,12 @@ Public Class ClassLogicNavigatorWrapper
 #Region "AcceptChanges Function"
     Private Sub AcceptChanges()
         If TypeOf _DataSource Is DataTable Then
-            ' AcceptChanges marks every row Unchanged, so reorders made here won't show in
-            ' GetChanges or in a data adapter update.
-            _DataSource.AcceptChanges()
+            ' Rows whose only change is the order column are marked Unchanged, so reorders made
+            ' here won't show in GetChanges or in a data adapter update. Other pending inserts,
+            ' edits and deletes are kept.
+            For Each r As DataRow In DirectCast(_DataSource, DataTable).Rows
+                If r.RowState = DataRowState.Modified AndAlso r.Table.Columns.Cast(Of DataColumn).All(Function(c) c.ColumnName = OrderField OrElse Equals(r(c, DataRowVersion.Original), r(c))) Then r.AcceptChanges()
+            Next
         End If
     End Sub
 #End Region
@@ -229,7 +232,7 @@ Public Class ClassLogicNavigatorWrapper
     Public Sub MoveDown()
         RaiseEvent NextClick(Me, New EventArgs)
         If DataSource Is Nothing = False Then
-            If Position < Count - 1 Then
+            If Position >= 0 AndAlso Position < Count - 1 Then
                 Dim i As Integer = Position
                 If TypeOf _DataSource Is DataTable Then
                     If (OrderField & "") <> "" Then
@@ -274,7 +277,7 @@ Public Class ClassLogicNavigatorWrapper
         Try
             RaiseEvent LastClick(Me, New EventArgs)
             If DataSource Is Nothing = False Then
-                If Position < Count - 1 Then
+                If Position >= 0 AndAlso Position < Count - 1 Then
                     Dim i As Integer = Position
                     If TypeOf _DataSource Is DataTable Then
                         If (OrderField & "") <> "" Then
@@ -426,7 +429,8 @@ Public Class ClassLogicNavigatorWrapper
                         Else
                             oListDet.Data = .Item(0) & ""
                         End If
-                        oListDet.Order = Val(.Item(OrderField))
+                        ' Without an order column every Order is 0.
+                        oListDet.Order = If(Trim(OrderField) = "", 0, Val(.Item(OrderField)))
                         Lst.Add(oListDet)
                     End With
                 Next
@@ -442,11 +446,11 @@ Public Class ClassLogicNavigatorWrapper
             With DirectCast(_DataSource, DataTable)
                 Dim DefaultViewDS As DataView = .DefaultView
 
-                ' Index is read as a DefaultView position. Each write changes the sort column, so
-                ' the view can re-sort before the next Index is looked up. A null list throws,
-                ' non-table sources are ignored, and no AcceptChanges is called here.
+                ' Index is read as a Rows position, as OrderedList gives it, so a re-sort of the
+                ' view after a write doesn't move the next lookup. A null list throws, non-table
+                ' sources are ignored, and no AcceptChanges is called here.
                 For Each orDet As OrderedListDet In LstOrder
-                    Dim rowtoUpdate As DataRowView = DefaultViewDS(orDet.Index)
+                    Dim rowtoUpdate As DataRow = .Rows(orDet.Index)
                     rowtoUpdate(OrderField) = orDet.Order
                 Next
 

@@ -154,10 +154,11 @@ Public Class ClassLogicRadioButtonGroup
 
             End If
 
-            ' Reset on both paths so a failure does not block later changes.
+            ' Reset on both paths so a failure does not block later changes. A failure is passed on.
             DoNotInvokeChanged = False
         Catch ex As Exception
             DoNotInvokeChanged = False
+            Throw
         End Try
     End Sub
 

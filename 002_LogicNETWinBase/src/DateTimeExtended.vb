@@ -313,10 +313,8 @@ Public Structure DateTimeExtended
     End Function
 
     Public Shared Function Compare(ByVal first As DateTimeExtended, ByVal second As DateTimeExtended) As Integer
-        ' Both clock readings are widened with the machine's local offset, so the offsets the
-        ' values carry play no part. For example, 10:00 +02:00 compares after 09:00 +00:00 here,
-        ' though the < operator says it is earlier.
-        Return DateTimeOffset.Compare(first.DateTime, second.DateTime)
+        ' Instants are compared, as by the < operator: 10:00 +02:00 is earlier than 09:00 +00:00.
+        Return DateTimeOffset.Compare(first.DatetimeOffSet, second.DatetimeOffSet)
     End Function
 
     Public Function CompareTo(ByVal other As DateTimeExtended) As Integer _
@@ -383,30 +381,29 @@ Public Structure DateTimeExtended
     End Operator
 
     Public Shared Function Parse(ByVal input As String) As DateTimeExtended
-        ' Only the clock reading of the parsed text survives. Any offset in the text is dropped,
-        ' and the result takes the machine's local offset for that date. The other Parse and
-        ' ParseExact overloads behave the same way.
-        Return New DateTimeExtended(DateTimeOffset.Parse(input).DateTime)
+        ' An offset in the text is kept. Text without one takes the machine's local offset for
+        ' that date. The other Parse and ParseExact overloads behave the same way.
+        Return New DateTimeExtended(DateTimeOffset.Parse(input))
     End Function
 
     Public Shared Function Parse(ByVal input As String, ByVal formatProvider As IFormatProvider) As DateTimeExtended
-        Return New DateTimeExtended(DateTimeOffset.Parse(input, formatProvider, DateTimeStyles.None).DateTime)
+        Return New DateTimeExtended(DateTimeOffset.Parse(input, formatProvider, DateTimeStyles.None))
     End Function
 
     Public Shared Function Parse(ByVal input As String, ByVal formatProvider As IFormatProvider, ByVal styles As DateTimeStyles) As DateTimeExtended
-        Return New DateTimeExtended(DateTimeOffset.Parse(input, formatProvider, styles).DateTime)
+        Return New DateTimeExtended(DateTimeOffset.Parse(input, formatProvider, styles))
     End Function
 
     Public Shared Function ParseExact(ByVal input As String, ByVal format As String, ByVal formatProvider As IFormatProvider) As DateTimeExtended
-        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, format, formatProvider, DateTimeStyles.None).DateTime)
+        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, format, formatProvider, DateTimeStyles.None))
     End Function
 
     Public Shared Function ParseExact(ByVal input As String, ByVal format As String, ByVal formatProvider As IFormatProvider, ByVal styles As DateTimeStyles) As DateTimeExtended
-        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, format, formatProvider, styles).DateTime)
+        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, format, formatProvider, styles))
     End Function
 
     Public Shared Function ParseExact(ByVal input As String, ByVal formats As String(), ByVal formatProvider As IFormatProvider, ByVal styles As DateTimeStyles) As DateTimeExtended
-        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, formats, formatProvider, styles).DateTime)
+        Return New DateTimeExtended(DateTimeOffset.ParseExact(input, formats, formatProvider, styles))
     End Function
 
     Public Function Subtract(ByVal value As DateTimeExtended) As TimeSpan
@@ -440,10 +437,9 @@ Public Structure DateTimeExtended
         Dim dt As Date
         Dim success As Boolean = Date.TryParse(input, dt)
         If success = True Then
-            ' On failure, result is left as it was. If the parsed Date has Local or Utc kind, the
-            ' DateTimeOffset constructor throws unless ApplicationOffset equals the offset of that
-            ' kind.
-            result = New DateTimeExtended(New DateTimeOffset(dt, ApplicationOffset))
+            ' On failure, result is left as it was. Text with a zone designator keeps its instant,
+            ' shown at ApplicationOffset.
+            result = New DateTimeExtended(AtApplicationOffset(dt))
         End If
 
         Return success
@@ -453,7 +449,7 @@ Public Structure DateTimeExtended
         Dim dt As Date
         Dim success As Boolean = Date.TryParse(input, formatProvider, styles, dt)
         If success = True Then
-            result = New DateTimeExtended(New DateTimeOffset(dt, ApplicationOffset))
+            result = New DateTimeExtended(AtApplicationOffset(dt))
         End If
 
         Return success
@@ -463,7 +459,7 @@ Public Structure DateTimeExtended
         Dim dt As Date
         Dim success As Boolean = Date.TryParseExact(input, format, formatProvider, styles, dt)
         If success = True Then
-            result = New DateTimeExtended(New DateTimeOffset(dt, ApplicationOffset))
+            result = New DateTimeExtended(AtApplicationOffset(dt))
         End If
 
         Return success
@@ -473,10 +469,19 @@ Public Structure DateTimeExtended
         Dim dt As Date
         Dim success As Boolean = DateTime.TryParseExact(input, formats, formatProvider, styles, dt)
         If success = True Then
-            result = New DateTimeExtended(New DateTimeOffset(dt, ApplicationOffset))
+            result = New DateTimeExtended(AtApplicationOffset(dt))
         End If
 
         Return success
+    End Function
+
+    ''' <summary>
+    ''' An Unspecified clock reading is labelled with ApplicationOffset. A Local or Utc one, from
+    ''' text with a zone designator, keeps its instant and is shifted to ApplicationOffset.
+    ''' </summary>
+    Private Shared Function AtApplicationOffset(ByVal dt As Date) As DateTimeOffset
+        If dt.Kind = DateTimeKind.Unspecified Then Return New DateTimeOffset(dt, ApplicationOffset)
+        Return New DateTimeOffset(dt).ToOffset(ApplicationOffset)
     End Function
 
     Public Overloads Function Equals(ByVal other As DateTimeExtended) As Boolean _
@@ -486,8 +491,9 @@ Public Structure DateTimeExtended
 
     Public Function CompareTo(ByVal obj As Object) As Integer _
         Implements IComparable.CompareTo
-        ' DateTime.CompareTo accepts only a DateTime or Nothing. Any other object, including a
-        ' DateTimeExtended, throws ArgumentException.
+        ' Another DateTimeExtended is compared by instant. Otherwise DateTime.CompareTo accepts
+        ' only a DateTime or Nothing, and any other object throws ArgumentException.
+        If TypeOf obj Is DateTimeExtended Then Return CompareTo(CType(obj, DateTimeExtended))
         Return mDatetimeOffset.DateTime().CompareTo(obj)
     End Function
 
@@ -578,9 +584,8 @@ Public Structure DateTimeExtended
     End Function
 
     Public Shared Function FromFileTime(ByVal fileTime As Long) As DateTimeExtended
-        ' FromFileTime gives a Local clock reading. It is relabelled with ApplicationOffset
-        ' without shifting the clock.
-        Return New DateTimeExtended(DateTime.FromFileTime(fileTime), ApplicationOffset)
+        ' The file time's instant is shifted to ApplicationOffset.
+        Return New DateTimeExtended(DateTimeOffset.FromFileTime(fileTime).ToOffset(ApplicationOffset))
     End Function
 
     Public Shared Function FromFileTimeUtc(ByVal fileTime As Long) As DateTimeExtended
@@ -611,7 +616,8 @@ Public Structure DateTimeExtended
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        Return mDatetimeOffset.DateTime.GetHashCode
+        ' Hashes the instant, as Equals compares it.
+        Return mDatetimeOffset.GetHashCode
     End Function
 
     ''' <summary>
@@ -674,16 +680,16 @@ Public Structure DateTimeExtended
     Public Shared Function FromRoundTripString(ByVal s As String) As DateTimeExtended
         Dim format = "O"
         ' Text without a zone suffix parses as Unspecified and is labelled with ApplicationOffset.
-        ' A trailing Z yields Utc kind and keeps offset zero.
+        ' Text with a Z or an offset keeps its instant, shown at ApplicationOffset.
         Return _
-            New DateTimeExtended(Date.ParseExact(s, format, InvariantCulture), ApplicationOffset)
+            New DateTimeExtended(AtApplicationOffset(Date.ParseExact(s, format, InvariantCulture)))
     End Function
 
     Public Function ToRoundTripString() As String
-        ' The clock reading has Unspecified kind, so "O" writes no zone suffix and the offset is
-        ' not stored in the text.
+        ' "O" on the DateTimeOffset writes the offset after the clock reading, so the text keeps
+        ' the instant.
         Const format = "O"
-        Return ToString(format, InvariantCulture)
+        Return mDatetimeOffset.ToString(format, InvariantCulture)
     End Function
 
     Public Shared Function FromddMMyyyy(ByVal s As String) As DateTimeExtended
@@ -736,17 +742,17 @@ Public Structure DateTimeExtended
     End Function
 
     ''' <summary>
-    ''' The clock reading is labelled with the machine's standard offset and then shifted. Example:
-    ''' with a base offset of +01:00 and ApplicationOffset +05:00, 10:00 becomes 14:00 at +05:00.
-    ''' BaseUtcOffset ignores daylight saving, and a Utc-kind input keeps offset zero before the
-    ''' shift.
+    ''' The clock reading is labelled with the machine's offset for that date and then shifted.
+    ''' Example: with a local offset of +01:00 and ApplicationOffset +05:00, 10:00 becomes 14:00
+    ''' at +05:00. The offset includes daylight saving, and a Utc-kind input keeps offset zero
+    ''' before the shift.
     ''' </summary>
     Public Shared Function FromLocalDateTime(ByVal d As DateTime) As DateTimeExtended
         Return _
                     New _
                         DateTimeExtended( _
                         d, _
-                        System.TimeZoneInfo.Local.BaseUtcOffset).SwitchOffset(ApplicationOffset)
+                        System.TimeZoneInfo.Local.GetUtcOffset(d)).SwitchOffset(ApplicationOffset)
     End Function
 
     'Cast to DateTimeExtended based on Local System DateTime - Important for
@@ -757,7 +763,7 @@ Public Structure DateTimeExtended
             New _
                 DateTimeExtended( _
                 d, _
-                System.TimeZoneInfo.Local.BaseUtcOffset).SwitchOffset(ApplicationOffset)
+                System.TimeZoneInfo.Local.GetUtcOffset(d)).SwitchOffset(ApplicationOffset)
     End Function
 
 End Structure

@@ -97,8 +97,10 @@ Imports System.Collections.ObjectModel
 
 
 		Catch ex As Exception
-			' Clears the guard if a handler throws, so later adds still raise BeforeAddItem.
+			' Clears the guard if a handler throws, so later adds still raise BeforeAddItem, and
+			' passes the exception on to the caller.
 			DoNotInvokeBeforeAddItem = False ' just in case.
+			Throw
 		End Try
 	End Sub
 
@@ -119,11 +121,11 @@ Imports System.Collections.ObjectModel
 				DoNotInvokeBeforeRemoveItem = False
 			End If
                If Not args.handled Then
-				MyBase.Remove(item)
-				RaiseEvent ItemRemoved(Me, item)
+				If MyBase.Remove(item) Then RaiseEvent ItemRemoved(Me, item)
 			End If
 		Catch ex As Exception
 			DoNotInvokeBeforeRemoveItem = False
+			Throw
 		End Try
 	End Sub
 
@@ -144,6 +146,7 @@ Imports System.Collections.ObjectModel
 			End If
 		Catch ex As Exception
 			DoNotInvokeBeforeRemoveItem = False
+			Throw
 		End Try
 	End Sub
 
@@ -165,6 +168,7 @@ Imports System.Collections.ObjectModel
 
 		Catch ex As Exception
 			DoNotInvokeBeforeAddItem = False ' just in case.
+			Throw
 		End Try
 	End Sub
 

@@ -79,8 +79,9 @@ Public Class LogicCheckedListBoxItemCollection
     End Property
     
     ''' <summary>
-    ''' Keeps checked positions aligned after a removal. Positions above the removed one move down
-    ''' by one, and the removed position is dropped. Example: checked {1, 3, 5}, remove 3 → {1, 4}.
+    ''' Keeps checked positions and item data aligned after a removal. Positions above the removed
+    ''' one move down by one, and the removed position is dropped. Example: checked {1, 3, 5},
+    ''' remove 3 → {1, 4}.
     ''' </summary>
     Private Sub LogicCheckedListBoxItemCollection_IndexRemoved(sender As Object, index As Integer) Handles MyBase.IndexRemoved
         Dim NewCheckedItemIndexes As New HashSet(Of Integer)
@@ -92,10 +93,20 @@ Public Class LogicCheckedListBoxItemCollection
             End If
         Next
         CheckedItemIndexes = NewCheckedItemIndexes
+        Dim NewItemDataCollection As New Dictionary(Of Integer, Integer)
+        For Each d In ItemDataCollection
+            If d.Key > index Then
+                NewItemDataCollection.Add(d.Key - 1, d.Value)
+            ElseIf d.Key < index Then
+                NewItemDataCollection.Add(d.Key, d.Value)
+            End If
+        Next
+        ItemDataCollection = NewItemDataCollection
     End Sub
 
     Private Sub LogicCheckedListBoxItemCollection_ItemsCleared(sender As Object, e As EventArgs) Handles MyBase.ItemsCleared
         CheckedItemIndexes.Clear()
+        ItemDataCollection.Clear()
     End Sub
 End Class
 
