@@ -50,14 +50,22 @@ Public Class FrmDisplay
         mid = GetRegistry("TxtMid")
         posid = GetRegistry("TxtPosId")
         portName = GetRegistry("TxtPortName")
-        ' An absent or empty value keeps the field as it is, so 115200 stays when the baud rate
-        ' is absent. A non-numeric value gives 0.
-        If GetRegistry("TxtBaudRate") <> "" Then baudRate = Val(GetRegistry("TxtBaudRate") & "")
-        If GetRegistry("TxtParity") <> "" Then parity = Val(GetRegistry("TxtParity") & "")
-        If GetRegistry("TxtDatabits") <> "" Then databits = Val(GetRegistry("TxtDatabits") & "")
-        If GetRegistry("TxtStopBits") <> "" Then stopBits = Val(GetRegistry("TxtStopBits") & "")
+        baudRate = GetRegistryNumber("TxtBaudRate", baudRate)
+        parity = GetRegistryNumber("TxtParity", parity)
+        databits = GetRegistryNumber("TxtDatabits", databits)
+        stopBits = GetRegistryNumber("TxtStopBits", stopBits)
         path = GetRegistry("TxtPath") & ""
     End Sub
+
+    ''' <summary>
+    ''' An absent or empty value keeps Current, so 115200 stays when the baud rate is absent. A
+    ''' non-numeric value gives 0.
+    ''' </summary>
+    Private Function GetRegistryNumber(Key As String, Current As Integer) As Integer
+        Dim Value As String = GetRegistry(Key)
+        If Value = "" Then Return Current
+        Return Val(Value)
+    End Function
 
     Private Sub DeleteAllFiles(path As String)
         Dim files() As String = Directory.GetFiles(path, "*.paytm", SearchOption.TopDirectoryOnly)
