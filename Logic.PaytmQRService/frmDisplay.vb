@@ -4,7 +4,7 @@ Imports Logic.NET.Win.Base
 Imports System.Threading
 
 Public Class FrmDisplay
-    Private obj As Paytm.QrDisplay
+    Private Device As Paytm.QrDisplay
     Dim mid As String = ""
     Dim posid As String = ""
     Dim portName As String
@@ -21,7 +21,7 @@ Public Class FrmDisplay
     Dim ClsQRDisplay As Paytm.QrDisplay
     Dim AppCap As String = "Paytm"
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FrmDisplay_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         GetSettings()
         ' Both a merchant id and an existing folder are required. Without them the device is
         ' never contacted and no folder is watched.
@@ -34,10 +34,10 @@ Public Class FrmDisplay
             MsgBox("Invalid settings", MsgBoxStyle.Critical, "Settings")
             Exit Sub
         End If
-        obj = New Paytm.QrDisplay
+        Device = New Paytm.QrDisplay
 
-        obj.downloadHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
-        obj.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
+        Device.downloadHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
+        Device.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
 
         ' The path is set before stale request files are removed, so requests left from an
         ' earlier run are never replayed.
@@ -76,8 +76,7 @@ Public Class FrmDisplay
     End Sub
 
     Private Sub FileSystemWatcher1_Changed(sender As Object, e As System.IO.FileSystemEventArgs) Handles FileSystemWatcher1.Changed
-        Dim s As String = e.FullPath
-        CheckFileCrated(e.FullPath)
+        CheckFileCreated(e.FullPath)
 
     End Sub
 
@@ -90,12 +89,11 @@ Public Class FrmDisplay
 
     End Sub
 
-    Private Sub CheckFileCrated(FullPath As String)
+    Private Sub CheckFileCreated(FullPath As String)
         Try
-            Dim s As String = FullPath
             ' Changed can fire several times for one write. Once a request has been handled
             ' and deleted, later events for it stop here.
-            If Not File.Exists(s) Then
+            If Not File.Exists(FullPath) Then
                 Exit Sub
             End If
             Dim counter As Integer = 0
@@ -123,33 +121,29 @@ Public Class FrmDisplay
                     End If
                 End Try
             End While
-            If File.Exists(s) Then
+            If File.Exists(FullPath) Then
                 Dim objFile As New ClassPrintFileInfo
                 objFile.FileFormat = ClassPrintFileInfo.DataFileFormat.vbnetFileText
-                objFile.Load(s)
-                Dim s1 As String
-                Dim sr As New StreamReader(objFile.FileData)
-                s1 = sr.ReadToEnd
-                Dim drq As New DisplayRequest
-                Dim obj As New JavaScriptSerializer()
-                drq = obj.Deserialize(Of DisplayRequest)(s1)
-                If drq Is Nothing Then
-
-                Else
-                    Select Case drq.MethodName
+                objFile.Load(FullPath)
+                Dim reader As New StreamReader(objFile.FileData)
+                Dim json As String = reader.ReadToEnd
+                Dim serializer As New JavaScriptSerializer()
+                Dim request As DisplayRequest = serializer.Deserialize(Of DisplayRequest)(json)
+                If request IsNot Nothing Then
+                    Select Case request.MethodName
                         Case "DisplaySuccess"
                             ' Amount is turned into text with the current culture, so 150.5
                             ' becomes "150.5".
-                            DisplaySuccess(drq.Mid & "", drq.OrderId & "", drq.Amount & "")
+                            DisplaySuccess(request.Mid & "", request.OrderId & "", request.Amount & "")
                         Case "DisplayHomeScreen"
-                            DisplayHomeScreen(drq.Mid & "")
+                            DisplayHomeScreen(request.Mid & "")
                         Case "DisplayQRCode"
-                            DisplayQRCode(drq.Mid & "", drq.OrderId & "", drq.QrData & "", drq.Amount & "")
+                            DisplayQRCode(request.Mid & "", request.OrderId & "", request.QrData & "", request.Amount & "")
                     End Select
                     ' The file is deleted even when MethodName matches no case. It is kept
                     ' when an exception is raised earlier, which is then shown in a message
                     ' box.
-                    My.Computer.FileSystem.DeleteFile(s)
+                    My.Computer.FileSystem.DeleteFile(FullPath)
                 End If
 
             End If
@@ -195,11 +189,7 @@ Public Class FrmDisplay
 
     Private Sub DisplaySuccess(Mid As String, OrderId As String, amount As String)
         ClsQRDisplay = New Paytm.QrDisplay
-        Dim status As Boolean = ClsQRDisplay.showSuccessScreen(Mid, portName, baudRate, parity, databits, stopBits, OrderId, amount, "Rs", debugMode)
-
-        If status = True Then
-        Else
-        End If
+        ClsQRDisplay.showSuccessScreen(Mid, portName, baudRate, parity, databits, stopBits, OrderId, amount, "Rs", debugMode)
     End Sub
 
     Private Sub DisplayHomeScreen(Mid As String)
@@ -212,10 +202,10 @@ Public Class FrmDisplay
     Private Sub DisplayQRCode(Mid As String, OrderId As String, qrdata As String, amount As String)
         ClsQRDisplay = New Paytm.QrDisplay
 
-        Dim status As Boolean = ClsQRDisplay.displayTxnQr(Mid, portName, baudRate, parity, databits, stopBits, OrderId, amount, qrdata, "Rs", debugMode)
+        ClsQRDisplay.displayTxnQr(Mid, portName, baudRate, parity, databits, stopBits, OrderId, amount, qrdata, "Rs", debugMode)
     End Sub
 
-    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub FrmDisplay_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         ' Hides the form so that only the tray icon remains.
         Me.Visible = False
 
@@ -223,8 +213,8 @@ Public Class FrmDisplay
 
     Private Sub HomeScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HomeScreenToolStripMenuItem.Click
         ' After a start with invalid settings there is no device object until the settings are saved.
-        If obj Is Nothing Then Exit Sub
-        obj.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
+        If Device Is Nothing Then Exit Sub
+        Device.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
 
     End Sub
 
@@ -239,9 +229,9 @@ Public Class FrmDisplay
             FileSystemWatcher1.Path = path
             FileSystemWatcher1.Filter = "*.paytm"
         End If
-        obj = New Paytm.QrDisplay
-        obj.downloadHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
-        obj.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
+        Device = New Paytm.QrDisplay
+        Device.downloadHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
+        Device.showHomeScreen(mid, portName, baudRate, parity, databits, stopBits, debugMode)
     End Sub
 
     Public Function GetRegistry(Key As String) As String
