@@ -30,7 +30,7 @@ Public Class ClassLogicCheckedListBoxWrapper
         Parent = _parent
         If Not _parent Is Nothing Then
             ' This guard keeps a control from being added twice when the parent already holds it.
-            If Not _parent.Controls.Contains(CType(Me, LogicClassControlBase)) Then
+            If Not _parent.Controls.Contains(Me) Then
                 Parent.Controls.Add(Me)
             End If
         End If
@@ -210,12 +210,11 @@ Public Class ClassLogicCheckedListBoxWrapper
             If TypeOf _Items.Item(Index) Is ClassForListBoxBinding Then
                 DirectCast(_Items.Item(Index), ClassForListBoxBinding).Data = value
             Else
-                Dim tmp As ClassForListBoxBinding
                 ' Appending "" turns a Nothing item into empty text. The current check state is
                 ' copied so that wrapping the item does not clear its check mark.
-                tmp = New ClassForListBoxBinding(_Items.Item(Index) & "", value)
-                tmp.Checked = Me.GetItemChecked(Index)
-                _Items.Item(Index) = tmp
+                Dim binding As New ClassForListBoxBinding(_Items.Item(Index) & "", value)
+                binding.Checked = Me.GetItemChecked(Index)
+                _Items.Item(Index) = binding
             End If
         End Set
     End Property
@@ -301,7 +300,7 @@ Public Class ClassLogicCheckedListBoxWrapper
     End Sub
 
     Public Sub SetSelected(index As Integer, value As Boolean)
-        _Items.SetItemChecked(index, IIf(value = 0, False, True))
+        _Items.SetItemChecked(index, value)
     End Sub
 
     Public Function GetItemChecked(Index As Integer) As Boolean
@@ -352,9 +351,7 @@ Public Class ClassLogicCheckedListBoxWrapper
         ' Only binding items carry a stored Checked value, so only they have their check state
         ' restored when the navigator moves.
         If TypeOf (Me.Items.Item(index)) Is ClassForListBoxBinding Then
-            Dim tmp As ClassForListBoxBinding
-            tmp = DirectCast(Items.Item(index), ClassForListBoxBinding)
-            Items.SetItemChecked(index, tmp.Checked)
+            Items.SetItemChecked(index, DirectCast(Items.Item(index), ClassForListBoxBinding).Checked)
         End If
 
     End Sub
@@ -365,10 +362,9 @@ Public Class ClassLogicCheckedListBoxWrapper
             If Not TypeOf (Me.Items.Item(_Navigator.Position)) Is ClassForListBoxBinding Then
 
                 RaiseEvent Refresh()
-                Dim tmp As Integer = _Navigator.Position
                 ' Setting SelectedIndex raises SelectedIndexChanged and writes the position back
                 ' to the navigator.
-                Me.SelectedIndex = tmp
+                Me.SelectedIndex = _Navigator.Position
             End If
 
         Catch ex As Exception
@@ -400,12 +396,12 @@ Public Class ClassLogicCheckedListBoxWrapper
 
                 ' Both states are read before either is written, so the second write does not see
                 ' the first one's change.
-                Dim ind1 As Boolean = Items.GetItemChecked(index1)
-                Dim ind2 As Boolean = Items.GetItemChecked(index2)
+                Dim checked1 As Boolean = Items.GetItemChecked(index1)
+                Dim checked2 As Boolean = Items.GetItemChecked(index2)
 
 
-                Items.SetItemChecked(index2, ind1)
-                Items.SetItemChecked(index1, ind2)
+                Items.SetItemChecked(index2, checked1)
+                Items.SetItemChecked(index1, checked2)
 
 
             End If

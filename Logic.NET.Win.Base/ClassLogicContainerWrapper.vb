@@ -21,15 +21,15 @@ Public Class ClassLogicContainerWrapper
     ''' </summary>
     Private Sub ReSetChildControls()
         If Not LinkedUIControl Is Nothing Then
-            For Each m_controlBase As LogicClassControlBase In Controls
+            For Each Child As LogicClassControlBase In Controls
                 ' Set any child Controls
-                If Not m_controlBase.LinkedUIControl Is Nothing Then
-                    If LinkedUIControl.Controls.Contains(m_controlBase.LinkedUIControl) = False Then LinkedUIControl.Controls.Add(m_controlBase.LinkedUIControl)
+                If Not Child.LinkedUIControl Is Nothing Then
+                    If LinkedUIControl.Controls.Contains(Child.LinkedUIControl) = False Then LinkedUIControl.Controls.Add(Child.LinkedUIControl)
                 Else
                     ' A child with no linked control yet is attached later, when it raises
                     ' LinkedControlUpdated. The handler is removed first so reruns don't add it twice.
-                    RemoveHandler m_controlBase.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
-                    AddHandler m_controlBase.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
+                    RemoveHandler Child.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
+                    AddHandler Child.LinkedControlUpdated, AddressOf ChildLinkedControlUpdated
                 End If
             Next
         End If
@@ -38,9 +38,9 @@ Public Class ClassLogicContainerWrapper
     ''' Attaches a child whose linked control was set after the child was added here.
     ''' </summary>
     Private Sub ChildLinkedControlUpdated(Sender As Object, e As System.EventArgs)
-        Dim m_bindingControl As LogicClassControlBase = CType(Sender, LogicClassControlBase)
-        If Not m_bindingControl.LinkedUIControl Is Nothing Then
-            If LinkedUIControl.Controls.Contains(m_bindingControl.LinkedUIControl) = False Then LinkedUIControl.Controls.Add(m_bindingControl.LinkedUIControl)
+        Dim Child As LogicClassControlBase = CType(Sender, LogicClassControlBase)
+        If Not Child.LinkedUIControl Is Nothing Then
+            If LinkedUIControl.Controls.Contains(Child.LinkedUIControl) = False Then LinkedUIControl.Controls.Add(Child.LinkedUIControl)
         End If
     End Sub
 End Class

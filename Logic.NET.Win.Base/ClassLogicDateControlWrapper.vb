@@ -105,7 +105,7 @@ Public Class ClassLogicDateControlWrapper
     <ScriptIgnore()>
     Public Property PromptInvalidDate As Boolean
         Get
-            Return CBool(mvarPromptInvalidDate)
+            Return mvarPromptInvalidDate
         End Get
         Set(value As Boolean)
             mvarPromptInvalidDate = value
@@ -116,7 +116,7 @@ Public Class ClassLogicDateControlWrapper
     <ScriptIgnore()>
     Public Property DateEntryRequired As Boolean
         Get
-            Return CBool(mvarDateEntryRequired)
+            Return mvarDateEntryRequired
         End Get
         Set(value As Boolean)
             mvarDateEntryRequired = value
@@ -127,7 +127,7 @@ Public Class ClassLogicDateControlWrapper
     <ScriptIgnore()>
     Public Property DateRangeFrom As String
         Get
-            Return CStr(mvarDateRangeFrom)
+            Return mvarDateRangeFrom
         End Get
         Set(value As String)
             mvarDateRangeFrom = value
@@ -138,7 +138,7 @@ Public Class ClassLogicDateControlWrapper
     <ScriptIgnore()> _
     Public Property DateRangeTo As String
         Get
-            Return CStr(mvarDateRangeTo)
+            Return mvarDateRangeTo
         End Get
         Set(value As String)
             mvarDateRangeTo = value
@@ -153,8 +153,8 @@ Public Class ClassLogicDateControlWrapper
     ''' </summary>
     Private Function ParseValue(ParaValue As String, Optional ParaReturnParsedValueOnly As Boolean = False) As String
         Try
-            Dim m_StringArray() As String = Split(ParaValue, "/")
-            If UBound(m_StringArray) > 1 Then
+            Dim DateParts() As String = Split(ParaValue, "/")
+            If UBound(DateParts) > 1 Then
                 ParaValue = Format(CDate(ParaValue), "MM/yyyy")
             End If
             If ParaReturnParsedValueOnly = True Then
@@ -166,16 +166,16 @@ Public Class ClassLogicDateControlWrapper
             m_PropGetMonthStartDate = ""
             If Trim(ParaValue) = "" Then Return ""
             If IsDate(ParaValue) = False Then Return ""
-            m_StringArray = Split(ParaValue, "/")
+            DateParts = Split(ParaValue, "/")
             ' After normalization, part 0 is the month and part 1 is the year.
-            Dim m_Date As Date = DateSerial(CInt(m_StringArray(1)), CInt(m_StringArray(0)), 1)
-            If IsDate(m_Date) Then m_PropGetMonthStartDate = Format(m_Date, "dd/MM/yyyy")
-            If IsDate(m_Date) Then
+            Dim MonthDate As Date = DateSerial(CInt(DateParts(1)), CInt(DateParts(0)), 1)
+            If IsDate(MonthDate) Then m_PropGetMonthStartDate = Format(MonthDate, "dd/MM/yyyy")
+            If IsDate(MonthDate) Then
                 ' Adding a month and then stepping back one day gives the true last day, including
                 ' February in leap years.
-                m_Date = m_Date.AddMonths(1)
-                m_Date = m_Date.AddDays(-1)
-                m_PropGetMonthEndDate = Format(m_Date, "dd/MM/yyyy")
+                MonthDate = MonthDate.AddMonths(1)
+                MonthDate = MonthDate.AddDays(-1)
+                m_PropGetMonthEndDate = Format(MonthDate, "dd/MM/yyyy")
             End If
             If m_ReturnMMYYDateAs = ReturnMMYYDateAsEnum.LastDateOfMonth Then
                 Return m_PropGetMonthEndDate

@@ -216,10 +216,9 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                 Else
                     If Trim(ValueMember) <> "" Then
-                        Dim tracum As Object
-                        tracum = GetPropertyValue(Items(index), ValueMember)
+                        Dim itemValue As Object = GetPropertyValue(Items(index), ValueMember)
 
-                        If tracum = value Then
+                        If itemValue = value Then
                             SelectedIndex = index
                             Exit Property
                         End If
@@ -348,13 +347,11 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
         End Get
         Set(ByVal value As Object)
             If TypeOf (Items(Index)) Is ClassComboBoxWrapperBinding Then
-                Dim simthis As ClassComboBoxWrapperBinding = Items(Index)
-                simthis.Data = value
+                CType(Items(Index), ClassComboBoxWrapperBinding).Data = value
             Else
                 ' A non-binding item is replaced by a binding built from its string form.
                 ' Concatenating "" turns Nothing into an empty string.
-                Dim simAdded As New ClassComboBoxWrapperBinding(Items(Index) & "", value)
-                Items(Index) = simAdded
+                Items(Index) = New ClassComboBoxWrapperBinding(Items(Index) & "", value)
             End If
         End Set
     End Property
@@ -540,8 +537,8 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                 ' The navigator position is captured before the rebuild so it can be restored once
                 ' Items is refilled.
-                Dim ShockedPosition = _Navigator.Position
-                Dim ShockedView As DataView = Nothing
+                Dim SavedPosition = _Navigator.Position
+                Dim RebindView As DataView = Nothing
 
                 If TypeOf _DataSource Is DataTable Then
                     ' In the DataTable branch, clear, change and add notifications all stay muted
@@ -555,9 +552,9 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                     ' Rows come from the table's DefaultView, so the item order follows its
                     ' current sort and filter. BindData instead adds Table.Rows in stored order.
-                    ShockedView = CType(_DataSource, DataTable).DefaultView
+                    RebindView = CType(_DataSource, DataTable).DefaultView
 
-                    For Each itm As DataRowView In ShockedView
+                    For Each itm As DataRowView In RebindView
                         ' The DataRow is stored, not the DataRowView, because GetSelectedValue and
                         ' GetSelectedText cast DataTable items to DataRow.
                         Items.Add(itm.Row)
@@ -573,9 +570,9 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
 
                     DoNotInvokeItemsAdded = True
-                    ShockedView = CType(_DataSource, DataView)
+                    RebindView = CType(_DataSource, DataView)
 
-                    For Each itm As DataRowView In ShockedView
+                    For Each itm As DataRowView In RebindView
                         Items.Add(itm)
                     Next
 
@@ -594,7 +591,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                 ' Restoring the captured position raises SelectedIndexChanged only if it differs
                 ' from the index kept through the muted clear.
-                SelectedIndex = ShockedPosition
+                SelectedIndex = SavedPosition
 
             End If
 
@@ -620,7 +617,7 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
     Public ReadOnly Property ItemList As String()
         Get
-            Dim bigList As New List(Of String)
+            Dim itemTexts As New List(Of String)
 
             ' With navigation on and a DisplayMember over a table or view, the text is read from
             ' the view in view order rather than from Items.
@@ -634,38 +631,38 @@ Public Class ClassLogicListBoxWrapper : Inherits LogicClassControlBase
 
                 If navView IsNot Nothing Then
                     For Each itm In navView
-                        bigList.Add(itm(DisplayMember))
+                        itemTexts.Add(itm(DisplayMember))
                     Next
                 End If
             Else
                 For index = 0 To Items.Count - 1
 
                     If TypeOf (Items(index)) Is ClassComboBoxWrapperBinding Then
-                        bigList.Add(CType(Items(index), ClassComboBoxWrapperBinding).Text)
+                        itemTexts.Add(CType(Items(index), ClassComboBoxWrapperBinding).Text)
                     ElseIf TypeOf (Items(index)) Is String Then
-                        bigList.Add(CType(Items(index), String))
+                        itemTexts.Add(CType(Items(index), String))
                     Else
                         If DataSource IsNot Nothing Then
                             If Trim(DisplayMember) <> "" Then
                                 If TypeOf _DataSource Is DataTable Then
-                                    bigList.Add(Items(index)(DisplayMember))
+                                    itemTexts.Add(Items(index)(DisplayMember))
                                 ElseIf TypeOf _DataSource Is DataView Then
-                                    bigList.Add(Items(index)(DisplayMember))
+                                    itemTexts.Add(Items(index)(DisplayMember))
                                 Else
-                                    bigList.Add(Items(index).ToString)
+                                    itemTexts.Add(Items(index).ToString)
                                 End If
                             Else
-                                bigList.Add(Items(index).ToString)
+                                itemTexts.Add(Items(index).ToString)
                             End If
                         Else
-                            bigList.Add(Items(index).ToString)
+                            itemTexts.Add(Items(index).ToString)
                         End If
                     End If
                 Next
             End If
 
 
-            Return bigList.ToArray
+            Return itemTexts.ToArray
         End Get
     End Property
 

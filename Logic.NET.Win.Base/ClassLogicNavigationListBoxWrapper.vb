@@ -14,7 +14,7 @@ Public Class ClassLogicNavigationListBoxWrapper
     ''' BringToFront) reach whichever wrapper matches Style. Both wrappers must expose those
     ''' members.
     ''' </summary>
-    Private VarListBox As Object
+    Private ActiveListBox As Object
 
     Private ListItems() As String
 
@@ -28,8 +28,8 @@ Public Class ClassLogicNavigationListBoxWrapper
 
     Public Event ItemPositionChanged(ByVal index As Integer)
 
-    Private WithEvents List1 As ClassLogicListBoxWrapper
-    Private WithEvents ChkListBox1 As ClassLogicCheckedListBoxWrapper
+    Private WithEvents StandardListBox As ClassLogicListBoxWrapper
+    Private WithEvents CheckBoxListBox As ClassLogicCheckedListBoxWrapper
     Public Event ItemInserted(ByVal sender As Object, ByVal Item As Object, ByVal Index As Integer)
     Public Event ItemsCleared(ByVal Sender As Object, ByVal e As EventArgs)
     Public Event ItemAdded(ByVal Sender As Object, ByVal item As Object)
@@ -42,12 +42,11 @@ Public Class ClassLogicNavigationListBoxWrapper
     Public Sub New()
         MyBase.New()
 
-        List1 = New ClassLogicListBoxWrapper
-        ChkListBox1 = New ClassLogicCheckedListBoxWrapper
-        VarListBox = List1
-        List1.EnableNavigation = True
-        ChkListBox1.EnableNavigation = True
-        VarListBox = List1
+        StandardListBox = New ClassLogicListBoxWrapper
+        CheckBoxListBox = New ClassLogicCheckedListBoxWrapper
+        ActiveListBox = StandardListBox
+        StandardListBox.EnableNavigation = True
+        CheckBoxListBox.EnableNavigation = True
         InitializeListBox()
 
     End Sub
@@ -61,31 +60,31 @@ Public Class ClassLogicNavigationListBoxWrapper
             End If
         End If
         ' The child lists get the same parent. _Navigator is attached by InitializeListBox.
-        List1 = New ClassLogicListBoxWrapper(Me.Parent)
-        ChkListBox1 = New ClassLogicCheckedListBoxWrapper(Me.Parent)
-        VarListBox = List1
-        List1.EnableNavigation = True
-        ChkListBox1.EnableNavigation = True
+        StandardListBox = New ClassLogicListBoxWrapper(Me.Parent)
+        CheckBoxListBox = New ClassLogicCheckedListBoxWrapper(Me.Parent)
+        ActiveListBox = StandardListBox
+        StandardListBox.EnableNavigation = True
+        CheckBoxListBox.EnableNavigation = True
         InitializeListBox()
     End Sub
 
     Public Property ListIndex() As Integer
         Get
-            ' Reads follow m_Style, while writes go through VarListBox. Both point at the same
+            ' Reads follow m_Style, while writes go through ActiveListBox. Both point at the same
             ' list once InitializeListBox has run.
             If m_Style = EnumListStyle.CheckBox Then
-                Return ChkListBox1.SelectedIndex
+                Return CheckBoxListBox.SelectedIndex
             End If
-            Return List1.SelectedIndex
+            Return StandardListBox.SelectedIndex
         End Get
         Set(ByVal Value As Integer)
-            VarListBox.SelectedIndex = Value
+            ActiveListBox.SelectedIndex = Value
         End Set
     End Property
 
     Public ReadOnly Property ListCount() As Integer
         Get
-            Return VarListBox.Items.Count
+            Return ActiveListBox.Items.Count
         End Get
     End Property
 
@@ -116,7 +115,7 @@ Public Class ClassLogicNavigationListBoxWrapper
             Exit Sub
         End If
 
-        VarListBox.Items.Clear()
+        ActiveListBox.Items.Clear()
         If m_ListItemData Is Nothing Then
             ReDim m_ListItemData(ListItems.Length)
         End If
@@ -148,21 +147,21 @@ Public Class ClassLogicNavigationListBoxWrapper
     End Sub
 
     Public Function GetCheckedLisItems() As LogicCheckedListBoxItemCollection
-        Return ChkListBox1.Items
+        Return CheckBoxListBox.Items
     End Function
 
     Public Function GetListBoxItems() As GenericListWrapper(Of Object)
-        Return List1.Items
+        Return StandardListBox.Items
     End Function
 
     Public Property List() As String()
         Get
             ' This gives Count + 1 slots, so the last entry stays Nothing. Reading the list also
             ' overwrites the cached ListItems.
-            ReDim ListItems(VarListBox.Items.Count)
+            ReDim ListItems(ActiveListBox.Items.Count)
             Dim n As Integer = 0
 
-            For Each item In VarListBox.Items
+            For Each item In ActiveListBox.Items
                 ListItems(n) = item.ToString
                 n += 1
 
@@ -186,51 +185,51 @@ Public Class ClassLogicNavigationListBoxWrapper
         End Set
     End Property
     Public Sub AddItem(ByVal Item As String, Optional ByVal ItemData As Integer = 0)
-        VarListBox.Items.Add(New ClassForListBoxBinding(Item, ItemData))
+        ActiveListBox.Items.Add(New ClassForListBoxBinding(Item, ItemData))
         RaiseEvent DataSourceChanged(Me, New System.EventArgs)
     End Sub
 
     Public Sub Clear()
-        VarListBox.Items.Clear()
+        ActiveListBox.Items.Clear()
     End Sub
 
     Public Sub RemoveItem(ByVal Index As Integer)
-        VarListBox.Items.RemoveAt(Index)
+        ActiveListBox.Items.RemoveAt(Index)
     End Sub
     Default Public Property Selected(ByVal Index As Integer) As Int16
         Get
             ' Only the checkbox style tracks checks. In standard style this always returns 0 and
             ' assignments are ignored. Any non-zero value means checked.
-            If TypeOf VarListBox Is ClassLogicCheckedListBoxWrapper Then
-                If CType(VarListBox, ClassLogicCheckedListBoxWrapper).Items.GetItemChecked(Index) Then
+            If TypeOf ActiveListBox Is ClassLogicCheckedListBoxWrapper Then
+                If CType(ActiveListBox, ClassLogicCheckedListBoxWrapper).Items.GetItemChecked(Index) Then
                     Return 1
                 End If
             End If
             Return 0
         End Get
         Set(ByVal Value As Int16)
-            If TypeOf VarListBox Is ClassLogicCheckedListBoxWrapper Then
-                CType(VarListBox, ClassLogicCheckedListBoxWrapper).Items.SetItemChecked(Index, IIf(Value = 0, False, True))
+            If TypeOf ActiveListBox Is ClassLogicCheckedListBoxWrapper Then
+                CType(ActiveListBox, ClassLogicCheckedListBoxWrapper).Items.SetItemChecked(Index, IIf(Value = 0, False, True))
             End If
         End Set
     End Property
 
     Public Property ItemData(Optional ByVal Index As Integer = 0) As Object
         Get
-            Return VarListBox.Items(Index).Data
+            Return ActiveListBox.Items(Index).Data
         End Get
         Set(ByVal Value As Object)
-            VarListBox.Items(Index).Data = Value
+            ActiveListBox.Items(Index).Data = Value
         End Set
     End Property
 
     Public ReadOnly Property SelCount() As Integer
         Get
-            If TypeOf VarListBox Is ClassLogicCheckedListBoxWrapper Then
-                Return CType(VarListBox, ClassLogicCheckedListBoxWrapper).SelCount
-            ElseIf TypeOf VarListBox Is ClassLogicListBoxWrapper Then
+            If TypeOf ActiveListBox Is ClassLogicCheckedListBoxWrapper Then
+                Return CType(ActiveListBox, ClassLogicCheckedListBoxWrapper).SelCount
+            ElseIf TypeOf ActiveListBox Is ClassLogicListBoxWrapper Then
                 ' A standard list reports at most one selection.
-                If CType(VarListBox, ClassLogicListBoxWrapper).SelectedIndex >= 0 Then
+                If CType(ActiveListBox, ClassLogicListBoxWrapper).SelectedIndex >= 0 Then
                     Return 1
                 End If
                 Return 0
@@ -241,31 +240,31 @@ Public Class ClassLogicNavigationListBoxWrapper
 
     Private Sub InitializeListBox()
         m_Style = Style
-        VarListBox = List1
+        ActiveListBox = StandardListBox
         If m_Style = EnumListStyle.CheckBox Then
-            VarListBox = ChkListBox1
+            ActiveListBox = CheckBoxListBox
             ' Reassigning the WithEvents field moves the ItemPositionChanged handler to the active
             ' list's navigator, so only that one is forwarded.
-            _Navigator = ChkListBox1.Navigator
+            _Navigator = CheckBoxListBox.Navigator
         Else
-            VarListBox = List1
-            _Navigator = List1.Navigator
+            ActiveListBox = StandardListBox
+            _Navigator = StandardListBox.Navigator
         End If
         ' Switching style starts the newly active list empty and refills it from ListItems. The
         ' inactive list keeps its items.
-        VarListBox.Items.Clear()
-        VarListBox.Visible = True
-        VarListBox.BringToFront()
+        ActiveListBox.Items.Clear()
+        ActiveListBox.Visible = True
+        ActiveListBox.BringToFront()
         FillList()
     End Sub
 
     Private Function GetItemData(ByVal Index As Integer) As Integer
         Try
             If Style = EnumListStyle.Standard Then
-                Return Val(List1(Index))
+                Return Val(StandardListBox(Index))
             End If
             ' Any exception ends the Function without a Return, so 0 is returned.
-            Return Val(ChkListBox1.ItemData(Index))
+            Return Val(CheckBoxListBox.ItemData(Index))
 
         Catch ex As Exception
 
@@ -282,12 +281,12 @@ Public Class ClassLogicNavigationListBoxWrapper
 
     Public Sub AddItemsFromDataView(ByVal ParaDataView As System.Data.DataView, ByVal ParaDataField As Integer, ByVal ParaDisplayField As Integer, Optional ByVal ParaClear As Boolean = True)
         If ParaClear Then
-            VarListBox.Items.Clear()
+            ActiveListBox.Items.Clear()
         End If
         ' Rows come from the view, so its RowFilter and Sort limit and order them. The field
         ' arguments are column ordinals.
         For Each row As System.Data.DataRowView In ParaDataView
-            VarListBox.Items.Add(New ClassForListBoxBinding(row(ParaDisplayField), row(ParaDataField)))
+            ActiveListBox.Items.Add(New ClassForListBoxBinding(row(ParaDisplayField), row(ParaDataField)))
         Next
 
         RaiseEvent DataSourceChanged(Me, New System.EventArgs)
@@ -297,47 +296,47 @@ Public Class ClassLogicNavigationListBoxWrapper
     ''' <summary>
     ''' Events from both lists are forwarded with this control as sender, whichever style is active.
     ''' </summary>
-    Private Sub ChkListBox1_IndexRemoved(ByVal Sender As Object, ByVal index As Integer) Handles ChkListBox1.IndexRemoved
+    Private Sub CheckBoxListBox_IndexRemoved(ByVal Sender As Object, ByVal index As Integer) Handles CheckBoxListBox.IndexRemoved
         RaiseEvent IndexRemoved(Me, index)
     End Sub
 
-    Private Sub ChkListBox1_ItemAdded(ByVal Sender As Object, ByVal item As Object) Handles ChkListBox1.ItemAdded
+    Private Sub CheckBoxListBox_ItemAdded(ByVal Sender As Object, ByVal item As Object) Handles CheckBoxListBox.ItemAdded
         RaiseEvent ItemAdded(Me, item)
     End Sub
 
-    Private Sub ChkListBox1_ItemCheckChanged(ByVal Sender As Object, ByVal index As Integer) Handles ChkListBox1.ItemCheckChanged
+    Private Sub CheckBoxListBox_ItemCheckChanged(ByVal Sender As Object, ByVal index As Integer) Handles CheckBoxListBox.ItemCheckChanged
         RaiseEvent ItemCheckChanged(Me, index)
     End Sub
 
-    Private Sub ChkListBox1_ItemInserted(ByVal sender As Object, ByVal Item As Object, ByVal Index As Integer) Handles ChkListBox1.ItemInserted
+    Private Sub CheckBoxListBox_ItemInserted(ByVal sender As Object, ByVal Item As Object, ByVal Index As Integer) Handles CheckBoxListBox.ItemInserted
         RaiseEvent ItemInserted(Me, Item, Index)
     End Sub
 
-    Private Sub ChkListBox1_ItemRemoved(ByVal Sender As Object, ByVal item As Object) Handles ChkListBox1.ItemRemoved
+    Private Sub CheckBoxListBox_ItemRemoved(ByVal Sender As Object, ByVal item As Object) Handles CheckBoxListBox.ItemRemoved
         RaiseEvent ItemRemoved(Me, item)
     End Sub
 
-    Private Sub ChkListBox1_ItemsCleared(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ChkListBox1.ItemsCleared
+    Private Sub CheckBoxListBox_ItemsCleared(ByVal Sender As Object, ByVal e As System.EventArgs) Handles CheckBoxListBox.ItemsCleared
         RaiseEvent ItemsCleared(Me, e)
     End Sub
 
-    Private Sub List1_IndexRemoved(ByVal Sender As Object, ByVal index As Integer) Handles List1.IndexRemoved
+    Private Sub StandardListBox_IndexRemoved(ByVal Sender As Object, ByVal index As Integer) Handles StandardListBox.IndexRemoved
         RaiseEvent IndexRemoved(Me, index)
     End Sub
 
-    Private Sub List1_ItemAdded(ByVal Sender As Object, ByVal item As Object) Handles List1.ItemAdded
+    Private Sub StandardListBox_ItemAdded(ByVal Sender As Object, ByVal item As Object) Handles StandardListBox.ItemAdded
         RaiseEvent ItemAdded(Me, item)
     End Sub
 
-    Private Sub List1_ItemInserted(ByVal sender As Object, ByVal Item As Object, ByVal Index As Integer) Handles List1.ItemInserted
+    Private Sub StandardListBox_ItemInserted(ByVal sender As Object, ByVal Item As Object, ByVal Index As Integer) Handles StandardListBox.ItemInserted
         RaiseEvent ItemInserted(Me, Item, Index)
     End Sub
 
-    Private Sub List1_ItemRemoved(ByVal Sender As Object, ByVal item As Object) Handles List1.ItemRemoved
+    Private Sub StandardListBox_ItemRemoved(ByVal Sender As Object, ByVal item As Object) Handles StandardListBox.ItemRemoved
         RaiseEvent ItemRemoved(Me, item)
     End Sub
 
-    Private Sub List1_ItemsCleared(ByVal Sender As Object, ByVal e As System.EventArgs) Handles List1.ItemsCleared
+    Private Sub StandardListBox_ItemsCleared(ByVal Sender As Object, ByVal e As System.EventArgs) Handles StandardListBox.ItemsCleared
         RaiseEvent ItemsCleared(Me, e)
     End Sub
 
@@ -348,9 +347,9 @@ Public Class ClassLogicNavigationListBoxWrapper
     Public ReadOnly Property Navigator() As ClassLogicNavigatorWrapper
         Get
             If m_Style = EnumListStyle.CheckBox Then
-                Return ChkListBox1.Navigator
+                Return CheckBoxListBox.Navigator
             End If
-            Return List1.Navigator
+            Return StandardListBox.Navigator
         End Get
     End Property
 
@@ -363,12 +362,12 @@ Public Class ClassLogicNavigationListBoxWrapper
         RaiseEvent ItemPositionChanged(index)
     End Sub
 
-    Private Sub List1_SelectedIndexChanged(ByVal Sender As Object, ByVal e As System.EventArgs) Handles List1.SelectedIndexChanged
+    Private Sub StandardListBox_SelectedIndexChanged(ByVal Sender As Object, ByVal e As System.EventArgs) Handles StandardListBox.SelectedIndexChanged
         ' OldIndex is always passed as 0. Only the new index is meaningful.
         RaiseEvent SelectedIndexChanged(0, ListIndex)
     End Sub
 
-    Private Sub ChkListBox1_SelectedIndexChanged(ByVal Sender As Object, ByVal e As System.EventArgs) Handles ChkListBox1.SelectedIndexChanged
+    Private Sub CheckBoxListBox_SelectedIndexChanged(ByVal Sender As Object, ByVal e As System.EventArgs) Handles CheckBoxListBox.SelectedIndexChanged
         RaiseEvent SelectedIndexChanged(0, ListIndex)
     End Sub
 

@@ -169,7 +169,8 @@ Public Class ClassLogicNavigatorWrapper
                         row1 = _DataSource.DefaultView(i - 1)
                         ' With seed 0 and Position 2, this row gets 2, the row above gets 3, and i
                         ' becomes 1, the new position.
-                        row(OrderField) = Threading.Interlocked.Decrement(i) + SeedValue + 1
+                        i -= 1
+                        row(OrderField) = i + SeedValue + 1
                         AcceptChanges()
                         row1(OrderField) = i + 1 + SeedValue + 1
                         AcceptChanges()
@@ -183,7 +184,8 @@ Public Class ClassLogicNavigatorWrapper
                     ' Non-table sources are read and written through their default indexer, late
                     ' bound, so the source must support both get and set.
                     obj = _DataSource(Position)
-                    obj2 = _DataSource(Threading.Interlocked.Decrement(i))
+                    i -= 1
+                    obj2 = _DataSource(i)
 
                     _DataSource(i) = obj
                     RaiseEvent ItemPositionChanged(i)
@@ -243,7 +245,8 @@ Public Class ClassLogicNavigatorWrapper
                         row1 = _DataSource.DefaultView(i + 1)
                         ' With seed 0 and Position 1, this row gets 3, the row below gets 2, and i
                         ' becomes 2, the new position.
-                        row(OrderField) = Threading.Interlocked.Increment(i) + SeedValue + 1
+                        i += 1
+                        row(OrderField) = i + SeedValue + 1
                         AcceptChanges()
                         row1(OrderField) = i - 1 + SeedValue + 1
                         AcceptChanges()
@@ -255,7 +258,8 @@ Public Class ClassLogicNavigatorWrapper
                     Dim obj, obj2 As Object
 
                     obj = _DataSource(Position)
-                    obj2 = _DataSource(Threading.Interlocked.Increment(i))
+                    i += 1
+                    obj2 = _DataSource(i)
 
                     _DataSource(i) = obj
                     RaiseEvent ItemPositionChanged(i)
@@ -291,18 +295,20 @@ Public Class ClassLogicNavigatorWrapper
                             row1(OrderField) = Count - 1 + SeedValue + 1
                             Dim _rows As New List(Of DataRowView)
                             Dim origin As Integer = i
-                            Threading.Interlocked.Decrement(i)
+                            i -= 1
                             ' Collects view rows from the old position to the end, after the two
                             ' writes above have re-sorted the view. They are then numbered from
                             ' origin + SeedValue + 1 upward: Position 1, Count 4 and seed 0 give
                             ' 2, 3, 4.
                             While i < Count - 1
-                                row = _DataSource.DefaultView(Threading.Interlocked.Increment(i))
+                                i += 1
+                                row = _DataSource.DefaultView(i)
                                 _rows.Add(row)
                             End While
                             i = origin
                             For Each row In _rows
-                                row(OrderField) = Threading.Interlocked.Increment(i) - 1 + SeedValue + 1
+                                i += 1
+                                row(OrderField) = i - 1 + SeedValue + 1
                                 AcceptChanges()
                             Next
                             i = Count - 1
@@ -315,7 +321,8 @@ Public Class ClassLogicNavigatorWrapper
                         While i < Count - 1
                             Dim obj, obj2 As Object
                             obj = _DataSource(i)
-                            obj2 = _DataSource(Threading.Interlocked.Increment(i))
+                            i += 1
+                            obj2 = _DataSource(i)
 
                             _DataSource(i) = obj
                             RaiseEvent ItemPositionChanged(i)
@@ -356,17 +363,19 @@ Public Class ClassLogicNavigatorWrapper
                         AcceptChanges()
                         row1(OrderField) = 0 + SeedValue + 1
                         Dim _rows As New List(Of DataRowView)
-                        Threading.Interlocked.Increment(i)
+                        i += 1
                         Dim origin As Integer = i
                         ' Collects view rows from the old position down to 0. They are then
                         ' numbered downward: Position 2 and seed 0 give 3, 2, 1.
                         While i > 0
-                            row = _DataSource.DefaultView(Threading.Interlocked.Decrement(i))
+                            i -= 1
+                            row = _DataSource.DefaultView(i)
                             _rows.Add(row)
                         End While
                         i = origin - 1
                         For Each row In _rows
-                            row(OrderField) = Threading.Interlocked.Decrement(i) + 1 + SeedValue + 1
+                            i -= 1
+                            row(OrderField) = i + 1 + SeedValue + 1
                             AcceptChanges()
                         Next
 
@@ -382,7 +391,8 @@ Public Class ClassLogicNavigatorWrapper
                         Dim obj, obj2 As Object
 
                         obj = _DataSource(i)
-                        obj2 = _DataSource(Threading.Interlocked.Decrement(i))
+                        i -= 1
+                        obj2 = _DataSource(i)
 
                         _DataSource(i) = obj
                         RaiseEvent ItemPositionChanged(i)
@@ -439,13 +449,8 @@ Public Class ClassLogicNavigatorWrapper
         Return Lst
     End Function
     Private Sub SetOrderedList(ByVal LstOrder As List(Of OrderedListDet))
-        Dim Lst As New List(Of OrderedListDet)
-        Dim x As Integer = 0
-
         If TypeOf _DataSource Is DataTable Then
             With DirectCast(_DataSource, DataTable)
-                Dim DefaultViewDS As DataView = .DefaultView
-
                 ' Index is read as a Rows position, as OrderedList gives it, so a re-sort of the
                 ' view after a write doesn't move the next lookup. A null list throws, non-table
                 ' sources are ignored, and no AcceptChanges is called here.

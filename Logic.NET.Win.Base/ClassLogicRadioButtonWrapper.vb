@@ -147,7 +147,7 @@ Public Class ClassLogicRadioButtonGroup
                 ' group with no button checked.
                 If NewCurrentItem.Checked Then
                     For Each Item As ClassLogicRadioButtonWrapper In Me
-                        If CType(Item, ClassLogicRadioButtonWrapper) Is NewCurrentItem Then Continue For
+                        If Item Is NewCurrentItem Then Continue For
                         Item.Checked = False
                     Next
                 End If

@@ -10,7 +10,7 @@ Public Class ControlUIProperties
 
     Public Property Initialized
 
-    Private DicChangedProperties As New HashSet(Of String)
+    Private ChangedProperties As New HashSet(Of String)
 
     ''' <summary>
     ''' Only the change record is reset. The properties keep their last values, but HasValue reports
@@ -18,11 +18,11 @@ Public Class ControlUIProperties
     ''' </summary>
     Public Sub Clear()
         Initialized = False
-        DicChangedProperties.Clear()
+        ChangedProperties.Clear()
     End Sub
 
     Public Function HasValue(ByVal PropertyName As String) As Boolean
-        Return DicChangedProperties.Contains(PropertyName)
+        Return ChangedProperties.Contains(PropertyName)
     End Function
 
     Dim _TopLevel As Boolean = True
@@ -39,7 +39,7 @@ Public Class ControlUIProperties
         Set(value As Boolean)
             _TopLevel = value
             Initialized = True
-            If Not DicChangedProperties.Contains("TopLevel") Then DicChangedProperties.Add("TopLevel")
+            If Not ChangedProperties.Contains("TopLevel") Then ChangedProperties.Add("TopLevel")
             ' The field and change record are updated before the owner is told, so the owner reads
             ' the new value. The owner is told even when the value did not change.
             _Owner.onFormPropertyChanged("TopLevel")
@@ -56,7 +56,7 @@ Public Class ControlUIProperties
         Set(value As LogicDockStyle)
             Initialized = True
             _Dock = value
-            If Not DicChangedProperties.Contains("Dock") Then DicChangedProperties.Add("Dock")
+            If Not ChangedProperties.Contains("Dock") Then ChangedProperties.Add("Dock")
 
             _Owner.onFormPropertyChanged("Dock")
         End Set
@@ -70,7 +70,7 @@ Public Class ControlUIProperties
         End Get
         Set(value As LogicFormBorderStyle)
             Initialized = True
-            If Not DicChangedProperties.Contains("FormBorderStyle") Then DicChangedProperties.Add("FormBorderStyle")
+            If Not ChangedProperties.Contains("FormBorderStyle") Then ChangedProperties.Add("FormBorderStyle")
             _FormBorderStyle = value
 
             _Owner.onFormPropertyChanged("FormBorderStyle")
@@ -87,7 +87,7 @@ Public Class ControlUIProperties
         Set(value As LogicFormWindowState)
             Initialized = True
             _WindowState = value
-            If Not DicChangedProperties.Contains("WindowState") Then DicChangedProperties.Add("WindowState")
+            If Not ChangedProperties.Contains("WindowState") Then ChangedProperties.Add("WindowState")
             _Owner.onFormPropertyChanged("WindowState")
         End Set
     End Property

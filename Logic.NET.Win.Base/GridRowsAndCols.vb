@@ -19,8 +19,6 @@ Public Class GridRows
             Return _Frozen
         End Get
         Set(ByVal value As Integer)
-            Dim F As Integer = _Frozen
-
             _Frozen = value
 
         End Set
@@ -35,7 +33,6 @@ Public Class GridRows
             Return _Fixed
         End Get
         Set(ByVal value As Integer)
-            Dim F As Integer = _Fixed
             _Fixed = value
 
         End Set
@@ -79,7 +76,7 @@ Public Class GridRows
     ''' On growth, each new row's Index equals its list position. Both events are raised once, after
     ''' the loop, not once per row. Shrinking raises only RowCountChanged.
     ''' </summary>
-    Private Sub UpdateCols(ByVal NewCount As Integer)
+    Private Sub UpdateRows(ByVal NewCount As Integer)
 
         ' An unchanged count returns here without raising events.
         If NewCount = Rows.Count Then Exit Sub
@@ -102,10 +99,10 @@ Public Class GridRows
 
             ' Keeps only styles on surviving rows. A new list replaces the grid's styles rather
             ' than editing the one being iterated.
-            Dim Styles2 As New Base.GenericListWrapper(Of GridCellStyle)
+            Dim KeptStyles As New Base.GenericListWrapper(Of GridCellStyle)
             'Adjust Styles
             For Each st As GridCellStyle In Grid.Styles
-                If st.Row < NewCount Then Styles2.Add(st)
+                If st.Row < NewCount Then KeptStyles.Add(st)
             Next
 
             ' Rows are removed from the end. For example, 10 rows set to 7 drops indexes 7, 8 and
@@ -115,7 +112,7 @@ Public Class GridRows
             Loop
 
             ' Set before the event so handlers see the trimmed styles.
-            Grid._Styles = Styles2
+            Grid._Styles = KeptStyles
 
             RaiseEvent RowCountChanged()
         End If
@@ -128,7 +125,7 @@ Public Class GridRows
         End Get
         Set(ByVal value As Integer)
 
-            UpdateCols(value)
+            UpdateRows(value)
 
         End Set
     End Property
@@ -192,7 +189,6 @@ Public Class GridCols
             Return _Fixed
         End Get
         Set(ByVal value As Integer)
-            Dim F As Integer = _Fixed
             _Fixed = value
 
         End Set

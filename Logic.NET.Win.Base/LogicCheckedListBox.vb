@@ -45,10 +45,10 @@ Public Class LogicCheckedListBoxItemCollection
 
     Public Function DataList() As List(Of ClassForListBoxBinding)
         Dim rv As New List(Of ClassForListBoxBinding)
-        For QueryVariable = 0 To Me.Count - 1
+        For index = 0 To Me.Count - 1
             ' Every item must be non-Nothing, since ToString is called on each.
-            Dim NewItem As New ClassForListBoxBinding(Me(QueryVariable).ToString, "")
-            NewItem.Checked = GetItemChecked(QueryVariable)
+            Dim NewItem As New ClassForListBoxBinding(Me(index).ToString, "")
+            NewItem.Checked = GetItemChecked(index)
             rv.Add(NewItem)
         Next
         Return rv
@@ -60,8 +60,8 @@ Public Class LogicCheckedListBoxItemCollection
     Public ReadOnly Property SelectedIndexes As Integer()
         Get
             Dim rv As New GenericListWrapper(Of Integer)
-            For QueryVariable = 0 To Count - 1
-                If GetItemChecked(QueryVariable) Then rv.Add(QueryVariable)
+            For index = 0 To Count - 1
+                If GetItemChecked(index) Then rv.Add(index)
             Next
             Return rv.ToArray
         End Get
@@ -71,8 +71,8 @@ Public Class LogicCheckedListBoxItemCollection
     Public ReadOnly Property SelectedItems As GenericListWrapper(Of Object)
         Get
             Dim rv As New GenericListWrapper(Of Object)
-            For QueryVariable = 0 To Count - 1
-                If GetItemChecked(QueryVariable) Then rv.Add(Me(QueryVariable))
+            For index = 0 To Count - 1
+                If GetItemChecked(index) Then rv.Add(Me(index))
             Next
             Return rv
         End Get

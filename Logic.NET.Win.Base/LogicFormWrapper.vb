@@ -342,7 +342,6 @@ Public MustInherit Class LogicFormWrapper
 
     End Sub
     Public Overloads Function ShowMessage(ByVal [Prompt] As String, ByVal [Buttons] As LogicMsgBoxStyle, ByVal [Title] As Object, ByVal ControlToFocus As String) As LogicMsgBoxResult
-        Dim MagBoxResult As LogicMsgBoxResult = LogicMsgBoxResult.Ok
         Dim HandledResult As LogicMsgBoxResult
         Dim Handled As Boolean
         ' Here WinHelpers is asked before the event, which is the reverse of the callback
@@ -355,8 +354,7 @@ Public MustInherit Class LogicFormWrapper
         ' convertible to LogicMsgBoxResult.
         TempResultData.Data = LogicMsgBoxResult.Ok 'Temporary result
         RaiseEvent MessageBoxObject(Prompt, Buttons, Title, TempResultData)
-        MagBoxResult = TempResultData.Data
-        Return MagBoxResult
+        Return TempResultData.Data
     End Function
     ''' <summary>
     ''' Return type LogicMsgBoxResult
@@ -378,11 +376,6 @@ Public MustInherit Class LogicFormWrapper
         ' checkpoint text, followed by the full original exception text.
         If Trim(CheckPoint) <> "" Then
             e = New Exception("Error Position : " & CheckPoint & vbNewLine & ex.ToString)
-        Else
-            Try
-                Dim LineNum As Integer = (New StackFrame(0, True)).GetFileLineNumber()
-            Catch ex2 As Exception
-            End Try
         End If
         ' In web mode ExceptionEvent receives the original exception, not the
         ' CheckPoint-wrapped one. The wrapping only reaches the desktop path.

@@ -39,25 +39,25 @@ Imports System.Runtime.Serialization.Formatters.Binary
     ''' </summary>
     ReadOnly Property Status As String
         Get
-            Dim dvSB As New System.Text.StringBuilder()
+            Dim StatusText As New System.Text.StringBuilder()
 
             If Me.DataDownloadedOn IsNot Nothing Then
-                dvSB.AppendLine("Data downloaded at : " & Me.DataDownloadedOn)
+                StatusText.AppendLine("Data downloaded at : " & Me.DataDownloadedOn)
             End If
 
             If Me.PendingBillsSentOn IsNot Nothing Then
-                dvSB.AppendLine("Pending Bills sent at: " & Me.PendingBillsSentOn)
+                StatusText.AppendLine("Pending Bills sent at: " & Me.PendingBillsSentOn)
             End If
 
             If Me.StockSynchronizedAt IsNot Nothing Then
-                dvSB.AppendLine("Stock Synchronized at: " & Me.StockSynchronizedAt)
+                StatusText.AppendLine("Stock Synchronized at: " & Me.StockSynchronizedAt)
             End If
 
             If Me.LastUpdateInstalledOn IsNot Nothing Then
-                dvSB.AppendLine("Application update installed on: " & Me.LastUpdateInstalledOn)
+                StatusText.AppendLine("Application update installed on: " & Me.LastUpdateInstalledOn)
             End If
 
-            Return dvSB.ToString()
+            Return StatusText.ToString()
         End Get
     End Property
 

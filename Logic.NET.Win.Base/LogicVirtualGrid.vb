@@ -30,13 +30,13 @@ Public Class LogicVirtualGrid
     ''' their rows.
     ''' </summary>
     Friend Sub ItemHasBeenRemoved(ByVal index As Integer)
-        Dim Styles2 As New GenericListWrapper(Of GridCellStyle)
+        Dim KeptStyles As New GenericListWrapper(Of GridCellStyle)
         For Each st As GridCellStyle In _Styles
             If st.Row = index Then Continue For
             If st.Row > index Then st.Row -= 1
-            Styles2.Add(st)
+            KeptStyles.Add(st)
         Next
-        _Styles = Styles2
+        _Styles = KeptStyles
         RaiseEvent RowRemoved(index)
     End Sub
 

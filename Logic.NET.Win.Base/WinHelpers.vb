@@ -189,7 +189,7 @@ Public NotInheritable Class WinHelpers
 	Public Shared Function MoveNumericValuesToPrn_Arr(ByVal NumericValue As Object, ByVal CheckIntger As Boolean, Optional ByVal ParaDecPlaces As Short = -1) As String
 		Try
 			Dim _ShowDec As Boolean
-			Dim _DecPattren As String = ""
+			Dim _DecPattern As String = ""
 			' -1 means no fixed decimals. 0 or any other value of 1 or less gives the pattern
 			' "#". 3 gives "#0.000".
 			If ParaDecPlaces = -1 Then
@@ -197,9 +197,9 @@ Public NotInheritable Class WinHelpers
 			Else
 				_ShowDec = True
 				If ParaDecPlaces > 0 Then
-					_DecPattren = "#0." & StrDup(ParaDecPlaces, "0")
+					_DecPattern = "#0." & StrDup(ParaDecPlaces, "0")
 				Else
-					_DecPattren = "#"
+					_DecPattern = "#"
 				End If
 			End If
 			' Nothing, DBNull, non-numeric input, zero and any exception all return ten
@@ -224,7 +224,7 @@ Public NotInheritable Class WinHelpers
 							' it, unrounded.
 							MoveNumericValuesToPrn_Arr = Val(NumericValue)
 						Else
-							MoveNumericValuesToPrn_Arr = ModWinBase.FormatNumber(NumericValue, _DecPattren)
+							MoveNumericValuesToPrn_Arr = ModWinBase.FormatNumber(NumericValue, _DecPattern)
 						End If
 					End If
 				Else
@@ -233,7 +233,7 @@ Public NotInheritable Class WinHelpers
 						' always printed.
 						MoveNumericValuesToPrn_Arr = ModWinBase.FormatNumber(NumericValue, "#0.00")
 					Else
-						MoveNumericValuesToPrn_Arr = ModWinBase.FormatNumber(NumericValue, _DecPattren)
+						MoveNumericValuesToPrn_Arr = ModWinBase.FormatNumber(NumericValue, _DecPattern)
 					End If
 				End If
 			Else
